@@ -1,0 +1,7 @@
+Partial Public Class SkCheckBox
+
+    Private Sub InitializeComponent()
+
+    End Sub
+
+End Class
