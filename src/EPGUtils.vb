@@ -705,7 +705,7 @@ Module EPGUtils
                 ' keys.
                 If InStr(Command(), "NFS") = 0 Then
                     sw.WriteLine(Now.ToLongTimeString & " Switching to Full Screen Mode ")
-                    If ssControl.ssAvail Then ssControl.SendFullScreenKeys(frmME)
+                    If ssControl.ssAvail Then ssControl.SendFullScreenKeys(frmMySplash)
                 Else
                     sw.WriteLine("------------------------------------------------------")
                     sw.WriteLine(" NFS Parameter Accepted - Not sending fullscreen keys to Showshifter")

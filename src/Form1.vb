@@ -660,7 +660,7 @@ Public Class Form1
                         CurrentDisplayMode = DisplayMode.Overlay
                         ' Leaving a guide view returns to the channel recorded when a channel was
                         ' last changed.
-                        CurrentChannel = OriginalChannel()
+                        CurrentChannel = OriginalChannel
                         epgDraw.EnsureChannelVisible(-1)
                     End If
 
@@ -773,10 +773,10 @@ Public Class Form1
                             CurrentDisplayMode = DisplayMode.Overlay
                             ' Recording the tuned channel here is what O/F11 returns to when
                             ' leaving a guide view.
-                            OriginalChannel() = CurrentChannel
+                            OriginalChannel = CurrentChannel
                             Application.DoEvents()
                         Else
-                            OriginalChannel() = CurrentChannel
+                            OriginalChannel = CurrentChannel
                         End If
                     End If
 

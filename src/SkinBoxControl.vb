@@ -358,7 +358,7 @@ Partial Public Class SkinBoxControl
     ''' Builds a separate SkinBox with the caller's colour, leaving the control's own slices alone.
     ''' On failure it comes back with every slice Nothing.
     ''' </summary>
-    Public Function CreateSkinBox(mColor As System.Drawing.Color, Alpha As Single) As SkinBox
+    Public Function CreateSkinBox(mColor As System.Drawing.Color, Optional Alpha As Single = 1.0) As SkinBox
         Dim newSkinBox As New SkinBox
         Try
             FixSkinImage()

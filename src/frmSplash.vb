@@ -52,7 +52,7 @@ Public Class frmSplash
     End Get
   End Property
 
-  Public Sub HandleCommand(ByVal strCmd As String)
+  Public Sub HandleCommand(ByVal strCmd As String) Implements mMain.SingleInstance.ISingleInstanceForm.HandleCommand
     Dim strArgs() As String
 
     Try
@@ -67,7 +67,7 @@ Public Class frmSplash
     End Try
 
   End Sub
-  Public Sub HandleCommand(ByVal strArgs() As String)
+  Public Sub HandleCommand(ByVal strArgs() As String) Implements mMain.SingleInstance.ISingleInstanceForm.HandleCommand
     For Each s As String In strArgs
     Next
 
