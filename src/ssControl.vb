@@ -366,7 +366,7 @@ Module ssControl
                         Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChanel(oChannel.MapChannel)
                         If Not (oSSDev Is Nothing) Then
                             Dim dStartTime As Date
-                            Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(BufferStart)
+                            Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(-BufferStart)
                             dStartTime = New Date(dFixedTime.Year, dFixedTime.Month, dFixedTime.Day, dFixedTime.Hour, dFixedTime.Minute, dFixedTime.Second)
                             Try
                                 If SelectedPriority <> -1 AndAlso CStr(recPriority.GetKey(SelectedPriority)) = "C1" Then 'Channel Change ONly
@@ -419,7 +419,7 @@ Module ssControl
                     Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChanel(oChannel.MapChannel)
                     If Not (oSSDev Is Nothing) Then
                         Dim dStartTime As Date
-                        Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(BufferStart)
+                        Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(-BufferStart)
                         dStartTime = New Date(dFixedTime.Year, dFixedTime.Month, dFixedTime.Day, dFixedTime.Hour, dFixedTime.Minute, dFixedTime.Second)
                         Try
                             If oSSVS.RemoveDATE(oSSDev.Name, "", dStartTime) Then
