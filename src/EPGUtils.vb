@@ -400,6 +400,7 @@ Module EPGUtils
         Dim iResults As Integer = 0
         strTrimmedSearchString = srchString.ToUpper.Trim
         srKeyword = strTrimmedSearchString
+        srMode = SearchResultsMode.Search
         For i = 0 To oShows.Count - 1
             s = oShows.GetByIndex(i)
             strTitle = s.Title.ToUpper.Trim
@@ -437,6 +438,7 @@ Module EPGUtils
         Dim iResults As Integer = 0
         strTrimmedSearchString = srchString.ToUpper.Trim
         srKeyword = strTrimmedSearchString
+        srMode = SearchResultsMode.Search
         For i = 0 To oShows.Count - 1
             s = oShows.GetByIndex(i)
 

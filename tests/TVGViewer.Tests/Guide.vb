@@ -121,6 +121,17 @@ Public Module Guide
         Return CType(frmMain.Invoke(f), T)
     End Function
 
+    ''' <summary>
+    ''' Paints the surface of the current mode now.
+    ''' </summary>
+    Public Sub Repaint()
+        Ui(Sub()
+               frmMain.RePaintMain()
+               frmMain.pictureBox1.Refresh()
+               frmMain.picChanOverlay.Refresh()
+           End Sub)
+    End Sub
+
     Public Sub Press(ByVal key As Keys)
         Ui(Sub() frmMain.Form1_KeyPress(frmMain, New KeyEventArgs(key)))
     End Sub
@@ -147,16 +158,18 @@ Public Module Guide
     End Function
 
     ''' <summary>
-    ''' Sends key to the open dialog of type T; with bCloses, waits until that dialog has gone.
+    ''' Sends key to the open dialog of type T; with bCloses, waits until that dialog has gone, with
+    ''' bOpens for nothing (its handler opens another dialog), else for its handler.
     ''' </summary>
-    Public Function DialogKey(Of T As Form)(ByVal key As Keys, Optional ByVal bCloses As Boolean = True) As T
+    Public Function DialogKey(Of T As Form)(ByVal key As Keys, Optional ByVal bCloses As Boolean = True, Optional ByVal bOpens As Boolean = False) As T
         Dim dlg As T = Dialog(Of T)()
         Dim onKeyDown As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
-        frmMain.BeginInvoke(New Action(Sub() onKeyDown.Invoke(dlg, New Object() {New KeyEventArgs(key)})))
+        Dim ar As IAsyncResult = frmMain.BeginInvoke(New Action(Sub() onKeyDown.Invoke(dlg, New Object() {New KeyEventArgs(key)})))
+        ' A closing key may open the next dialog before its handler returns.
         If bCloses Then
             Wait(Function() Ui(Function() dlg.IsDisposed OrElse Not dlg.Visible), 20)
-        Else
-            Ui(Sub() Application.DoEvents())
+        ElseIf Not bOpens Then
+            Finish(ar)
         End If
         Return dlg
     End Function
