@@ -68,7 +68,8 @@ Module GDIUtils
         Dim sCol As String
         sCol = Replace(sHex, "#", "")
         sCol = Replace(sCol, "0x", "")
-        If (sCol.Length = 0) Then
+        ' Replace gives Nothing for an empty result.
+        If (sCol = "") Then
             Return 0
         End If
         value = Integer.Parse(sCol, Globalization.NumberStyles.HexNumber)

@@ -21,7 +21,15 @@ Public Module Guide
 
     Public Sub Start()
         SyncLock Folder
-            If bStarted Then Return
+            ' A dialog left open by a failed test is closed before the next one.
+            If bStarted Then
+                Ui(Sub()
+                       For Each oForm As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToArray()
+                           oForm.Close()
+                       Next
+                   End Sub)
+                Return
+            End If
             bStarted = True
             Directory.CreateDirectory(Folder)
             WriteFiles(Folder, Config(Nothing))
@@ -199,6 +207,7 @@ Public Module Guide
                CurrentDisplayMode = DisplayMode.Browse
                CurrentChannel = Channels(iChannel)
                CurrentShow = oShow.Key
+               frmMain.RePaintMain()
            End Sub)
         Return oShow
     End Function
