@@ -17,6 +17,8 @@ Public Module Guide
     Public ReadOnly Categories() As String = {"News/Current Affairs", "Lifestyle/Cookery", "Drama", "Sport/Motor Racing/"}
     Public ReadOnly Channels() As String = {"one.test", "two.test", "three.test"}
     Public ChildLog As String = ""
+    ''' <summary>Mode, overlay shown, tuned channel, channel and show counts, splash text after the start.</summary>
+    Public Loaded As String = ""
     Private bStarted As Boolean = False
 
     Public Sub Start()
@@ -41,6 +43,7 @@ Public Module Guide
             oThread.IsBackground = True
             oThread.Start()
             Wait(Function() frmMain IsNot Nothing AndAlso Not frmMain.bLoading AndAlso frmMain.IsHandleCreated)
+            Ui(Sub() Loaded = String.Format("{0} {1} {2} {3} {4} {5}", CurrentDisplayMode, frmMain.Visible AndAlso frmMain.picChanOverlay.Visible, OriginalChannel, oChannels.Count, oShows.Count, strLoadingText))
         End SyncLock
     End Sub
 

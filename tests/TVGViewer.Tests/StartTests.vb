@@ -9,12 +9,7 @@ Public Class StartTests
     <Fact>
     Public Sub StartLoadsListingsAndOpensOverlayOnTheRecordersChannel()
         ' The run started by Guide: frmSplash as Sub Main runs it, on the stand-in's first channel.
-        Assert.Equal(3, oChannels.Count)
-        Assert.Equal(3 * 48 + 1, oShows.Count)
-        Assert.Equal(DisplayMode.Overlay, Ui(Function() CurrentDisplayMode))
-        Assert.True(Ui(Function() frmMain.Visible AndAlso frmMain.picChanOverlay.Visible))
-        Assert.Equal("one.test", OriginalChannel)
-        Assert.Equal("LOADING COMPLETE", strLoadingText)
+        Assert.Equal("Overlay True one.test 3 145 LOADING COMPLETE", Loaded)
     End Sub
 
     <Fact>
