@@ -43,6 +43,11 @@ Public Module Guide
             oThread.IsBackground = True
             oThread.Start()
             Wait(Function() frmMain IsNot Nothing AndAlso Not frmMain.bLoading AndAlso frmMain.IsHandleCreated)
+            ' The splash's Load shows the overlay after a last DoEvents; a start that never does leaves it False.
+            Try
+                Wait(Function() Ui(Function() frmMain.picChanOverlay.Visible), 20)
+            Catch ex As TimeoutException
+            End Try
             Ui(Sub() Loaded = String.Format("{0} {1} {2} {3} {4} {5}", CurrentDisplayMode, frmMain.Visible AndAlso frmMain.picChanOverlay.Visible, OriginalChannel, oChannels.Count, oShows.Count, strLoadingText))
         End SyncLock
     End Sub
