@@ -121,6 +121,16 @@ Public Module Guide
             "<channel number=""9"" name=""THREE"" /><profile name=""HIGH QUALITY"" /><profile name=""LOW QUALITY"" /></showshifter>")
     End Sub
 
+    ''' <summary>
+    ''' Writes the test config again and reloads the guide from it, as after a start.
+    ''' </summary>
+    Public Sub Reload()
+        ' Only DS1 and DS2 set UseDGShow; a start has it False.
+        ssControl.UseDGShow = False
+        File.WriteAllText("EPGConfig.xml", Config(Nothing))
+        Ui(Sub() InitializeEPG(False))
+    End Sub
+
     Public Sub Wait(ByVal condition As Func(Of Boolean), Optional ByVal iSeconds As Integer = 60)
         Dim dEnd As Date = Now.AddSeconds(iSeconds)
         Do Until condition()

@@ -48,13 +48,6 @@ Public Class RecordTests
         Return oShow
     End Function
 
-    Private Sub Reload()
-        ' Only DS1 and DS2 set UseDGShow; a start has it False.
-        ssControl.UseDGShow = False
-        File.WriteAllText("EPGConfig.xml", Config(Nothing))
-        Ui(Sub() InitializeEPG(False))
-    End Sub
-
     Private Sub Scheduling(ByVal sXml As String)
         Dim oDoc As New XmlDocument
         oDoc.LoadXml("<epgconfig>" & sXml & "</epgconfig>")

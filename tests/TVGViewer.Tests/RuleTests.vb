@@ -77,8 +77,7 @@ Public Class RuleTests
             Dim oTwo As TVChannel = CType(oChannels("two.test"), TVChannel)
             Assert.Equal({"one.test", "three.test", "1", "7"}, {oTwo.PreviousChannel, oTwo.NextChannel, oTwo.Index.ToString(), oTwo.MapChannel.ToString()})
         Finally
-            File.WriteAllText("EPGConfig.xml", Config(Nothing))
-            Ui(Sub() InitializeEPG(False))
+            Reload()
         End Try
     End Sub
 

@@ -61,8 +61,7 @@ Public Class StartTests
                 Assert.Equal(3 * 48, oShows.Count)
                 Assert.Equal("Drama Night", Guide.ShowOn(2, Today.AddDays(1)).Title)
             Finally
-                File.WriteAllText("EPGConfig.xml", Config(Nothing))
-                Ui(Sub() InitializeEPG(False))
+                Reload()
             End Try
         End Using
     End Sub
