@@ -268,6 +268,7 @@ Module EPGUtils
             If System.IO.File.Exists(strFilePath) Then
                 sr = New System.IO.StreamReader(System.IO.File.OpenRead(strFilePath))
                 strGuideData = sr.ReadToEnd()
+                sr.Close()
             Else
                 strGuideData = ""
             End If
@@ -370,16 +371,16 @@ Module EPGUtils
             End If
             If sIL Then
                 iResults += 1
-                ' Chr(233) separates entries, so it must not appear in a key or title.
-                sL = IIf(sL = "", "", sL & Chr(233)) & s.Key
+                ' vbNullChar separates entries; XML text cannot hold it, so no key or title does.
+                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
                 ' Numbering starts at 1; the line reads like "3) Wed 07:30PM  - Title".
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & Chr(233)) & strTitle
+                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, Chr(233)), Split(sl2, Chr(233)))
+        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
         srCatList = Join(CategoryList, ", ")
         srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
         Return iResults
@@ -407,14 +408,14 @@ Module EPGUtils
             ' InStr with an empty search string matches every show whose title is not empty.
             If InStr(strTitle, strTrimmedSearchString) > 0 Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & Chr(233)) & s.Key
+                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & Chr(233)) & strTitle
+                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, Chr(233)), Split(sl2, Chr(233)))
+        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
         srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
@@ -465,14 +466,14 @@ Module EPGUtils
             ' add to results
             If bInclude Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & Chr(233)) & s.Key
+                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & Chr(233)) & strTitle
+                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, Chr(233)), Split(sl2, Chr(233)))
+        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
         srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
@@ -511,14 +512,14 @@ Module EPGUtils
             ' add to results
             If bInclude Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & Chr(233)) & s.Key
+                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & Chr(233)) & strTitle
+                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, Chr(233)), Split(sl2, Chr(233)))
+        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
         srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
@@ -684,7 +685,9 @@ Module EPGUtils
                 oCategories.Clear()
                 sw.WriteLine(Now.ToLongTimeString & " Loaded Configuration")
 
-                ' initialise channels
+                ' initialise channels; InitChannels ends the program on a bad config, so the log is
+                ' written out first
+                sw.Flush()
                 InitChannels()
                 sw.WriteLine(Now.ToLongTimeString & " Initialized Channels")
                 SetLoadingText("GENERATING GRAPHICS")

@@ -561,6 +561,7 @@ Public Class Form1
                         oSearchDialog.FormInit(600, 420)
                         oSearchDialog.txtSearch.Focus()
                         oSearchDialog.ShowDialog()
+                        oSearchDialog.Dispose()
                         ' srSearched is set by the search dialog, and the view switches to results
                         ' only when a search actually ran.
                         If EPGUtils.srSearched Then
@@ -572,6 +573,7 @@ Public Class Form1
                         Dim oSearchDialog As New frmSrch
                         oSearchDialog.txtSearch.Select()
                         oSearchDialog.ShowDialog()
+                        oSearchDialog.Dispose()
                         If EPGUtils.srSearched Then
                             CurrentDisplayMode = DisplayMode.SearchResults
                             Application.DoEvents()
@@ -889,14 +891,17 @@ Public Class Form1
 
     End Sub
     ''' <summary>
-    ''' Rebuilds the off-screen buffers and the background frame only when pictureBox1's size
-    ''' differs from the last recorded size, and then stores the new size.
+    ''' Rebuilds the off-screen buffers and the background frame only when the form is taller than
+    ''' 10 pixels and pictureBox1's size differs from the last recorded size, and then stores the
+    ''' new size.
     ''' </summary>
     Public Sub CheckSizes()
-        If Me.Height > 10 And pictureBox1.Width <> iLastSize.Width Or pictureBox1.Height <> iLastSize.Height Then
+        If Me.Height > 10 And (pictureBox1.Width <> iLastSize.Width Or pictureBox1.Height <> iLastSize.Height) Then
             If picChanOverlay.Visible = True Then
                 picChanOverlay.Visible = False
             End If
+            imgOffscreen.Dispose()
+            imgBackground.Dispose()
             imgOffscreen = New Bitmap(pictureBox1.Width, pictureBox1.Height)
             imgBackground = New Bitmap(pictureBox1.Width, pictureBox1.Height)
             epgDraw.FixSizes(pictureBox1)
@@ -904,7 +909,9 @@ Public Class Form1
             iLastSize.Height = pictureBox1.Height
             ' The frame and corner overlays are drawn once into imgBackground, so later paints can
             ' reuse them.
-            pictureBox1.DrawExternalOverlay(Graphics.FromImage(imgBackground), pictureBox1.Width, pictureBox1.Height, pictureBox1.LeftTopOverlay, Nothing, pictureBox1.RightTopOverlay, Me.pbHO.Image)
+            Using g As Graphics = Graphics.FromImage(imgBackground)
+                pictureBox1.DrawExternalOverlay(g, pictureBox1.Width, pictureBox1.Height, pictureBox1.LeftTopOverlay, Nothing, pictureBox1.RightTopOverlay, Me.pbHO.Image)
+            End Using
         End If
     End Sub
     Public Sub RePaintMain()

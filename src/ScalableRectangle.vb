@@ -44,8 +44,8 @@ Public Class ScalableRectangle
     End Sub
 
     Public Function SetNewBounds(ByVal NewBounds As Rectangle) As Rectangle
-        NewBounds = GetNewRect(NewBounds)
-        Return NewBounds
+        Me.NewBounds = GetNewRect(NewBounds)
+        Return Me.NewBounds
     End Function
 
     Public Function GetNewRect(ByVal NewBounds As Rectangle) As Rectangle

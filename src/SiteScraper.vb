@@ -30,7 +30,7 @@ Public Class SiteScraper
         If _ipos > -1 Then
             _temp = _temp.Remove(0, _ipos + istrStartT.Length)
             _iposEnd = _temp.IndexOf(istrEndT)
-            If _iposEnd > 0 Then
+            If _iposEnd > -1 Then
                 _temp = _temp.Remove(_iposEnd, _temp.Length - _iposEnd)
             End If
             _result = _temp
@@ -128,13 +128,14 @@ Public Class SiteScraper
         ' Only http and https URLs produce an HttpWebRequest here; other schemes fail the
         ' conversion. HTTP errors throw rather than returning False.
         Dim req As HttpWebRequest = WebRequest.Create(istrURL)
-        Dim resp As HttpWebResponse = req.GetResponse
-        Dim _sr As IO.StreamReader
-        Dim _iStream As IO.Stream = resp.GetResponseStream()
-        istrData = ""
-        ' ASCII decoding turns every non-ASCII byte into "?".
-        _sr = New IO.StreamReader(_iStream, System.Text.Encoding.ASCII)
-        istrData = _sr.ReadToEnd() & ""
+        Using resp As HttpWebResponse = req.GetResponse
+            Dim _iStream As IO.Stream = resp.GetResponseStream()
+            istrData = ""
+            ' ASCII decoding turns every non-ASCII byte into "?".
+            Using _sr As New IO.StreamReader(_iStream, System.Text.Encoding.ASCII)
+                istrData = _sr.ReadToEnd() & ""
+            End Using
+        End Using
         ' False only when the body is empty.
         Return istrData <> ""
     End Function

@@ -17,7 +17,11 @@ Partial Public Class SkCheckBox
             ' offset of 7.
             oUFS.channel.Draw(pevent.Graphics, Me.Text, oUFS.epgChannelPadding, (((Me.Height - oUFS.channel.CoreFont.Height) / 2)), Me.Width - 2 * oUFS.epgChannelPadding, True, , IsFocus)
             ' Width - 1 and Height - 1 keep the frame's right and bottom edges inside the control.
-            If IsFocus Then pevent.Graphics.DrawRectangle(New Pen(oUFS.channel.SelectedColor, 2), New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
+            If IsFocus Then
+                Using oFrame As New Pen(oUFS.channel.SelectedColor, 2)
+                    pevent.Graphics.DrawRectangle(oFrame, New Rectangle(0, 0, Me.Width - 1, Me.Height - 1))
+                End Using
+            End If
         End If
     End Sub
 

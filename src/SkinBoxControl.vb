@@ -238,9 +238,9 @@ Partial Public Class SkinBoxControl
             ' whatever slice it held before. Any drawing error is swallowed the same way.
             If rSrc.Width > 0 And rSrc.Height > 0 Then
                 ImageIn = New System.Drawing.Bitmap(rSrc.Width, rSrc.Height)
-                With Drawing.Graphics.FromImage(ImageIn)
-                    .DrawImage(ImageSrc, 0, 0, rSrc, System.Drawing.GraphicsUnit.Pixel)
-                End With
+                Using g As Graphics = Drawing.Graphics.FromImage(ImageIn)
+                    g.DrawImage(ImageSrc, 0, 0, rSrc, System.Drawing.GraphicsUnit.Pixel)
+                End Using
             End If
         Catch ex As Exception
 
@@ -256,8 +256,13 @@ Partial Public Class SkinBoxControl
 
             ' Each shift is scaled to 0-255 here and divided back by 255 in CreateParts, so 0.5
             ' becomes 128 and then about 0.502. Color.FromArgb throws for a shift outside 0 to 1,
-            ' and the handler then leaves the previous slices in place.
-            SkBox.CreateParts(mvarSkinImage, Me, Color.FromArgb(CInt(255 * mvarRedShift), CInt(255 * mvarGreenShift), CInt(255 * mvarBlueShift)), mvarAlphaShift)
+            ' and the handler then leaves the previous slices in place. Without ShiftColors the
+            ' slices are cut from the skin image as it is.
+            If mvarColorShift Then
+                SkBox.CreateParts(mvarSkinImage, Me, Color.FromArgb(CInt(255 * mvarRedShift), CInt(255 * mvarGreenShift), CInt(255 * mvarBlueShift)), mvarAlphaShift)
+            Else
+                SkBox.CreateParts(mvarSkinImage, Me)
+            End If
         Catch ex As Exception
 
         End Try
@@ -269,12 +274,15 @@ Partial Public Class SkinBoxControl
 
         Try
             ' The background is a cached bitmap of the control's size, built only when the skin is
-            ' marked dirty or one of the images is missing.
-            If SkinDirty Or mvarSkinImage Is Nothing Or _bkground Is Nothing Then
+            ' marked dirty, one of the images is missing or the control has been resized.
+            If SkinDirty Or mvarSkinImage Is Nothing OrElse _bkground Is Nothing OrElse _bkground.Size <> Size Then
                 ReSplitSkinnedPanel(dtSkinBox)
+                If Not _bkground Is Nothing Then _bkground.Dispose()
                 _bkground = New Bitmap(Width, Height)
                 ' Drawing into the cached bitmap clears SkinDirty, so later paints just copy it.
-                DrawExternalOverlay(Graphics.FromImage(_bkground), Width, Height, mvarLeftTopOverlay, mvarLeftBottomOverlay, mvarRightTopOverlay, mvarRightBottomOverlay)
+                Using g As Graphics = Graphics.FromImage(_bkground)
+                    DrawExternalOverlay(g, Width, Height, mvarLeftTopOverlay, mvarLeftBottomOverlay, mvarRightTopOverlay, mvarRightBottomOverlay)
+                End Using
             End If
             If Not _bkground Is Nothing Then
                 e.Graphics.DrawImageUnscaled(_bkground, 0, 0)
@@ -290,9 +298,10 @@ Partial Public Class SkinBoxControl
         Try
             If SkinDirty Or mvarSkinImage Is Nothing Then
                 ReSplitSkinnedPanel(dtSkinBox)
+                ' The cached background still holds the old slices, so the next Paint rebuilds it.
+                _bkground = Nothing
             End If
-            ' Cleared after the resplit so the next Paint reuses the cached background instead of
-            ' cutting the slices again.
+            ' Cleared after the resplit so the slices are not cut again.
             SkinDirty = False
             dtSkinBox.Draw(g, New Rectangle(0, 0, iW, iH))
         Catch ex As Exception
@@ -421,12 +430,13 @@ Partial Public Class SkinBoxControl
             ' baked into every slice and the source image is left untouched. If no skin image has
             ' been cut, imgMaster is Nothing and this throws to the caller's handler.
             Dim imgClone As System.Drawing.Image = New Bitmap(imgMaster.Width, imgMaster.Height)
-            With Graphics.FromImage(imgClone)
-                .DrawImage(imgMaster, New Rectangle(0, 0, imgMaster.Width, imgMaster.Height), 0, 0, imgMaster.Width, imgMaster.Height, GraphicsUnit.Pixel, myImageAttributes)
-            End With
+            Using g As Graphics = Graphics.FromImage(imgClone)
+                g.DrawImage(imgMaster, New Rectangle(0, 0, imgMaster.Width, imgMaster.Height), 0, 0, imgMaster.Width, imgMaster.Height, GraphicsUnit.Pixel, myImageAttributes)
+            End Using
             myImageAttributes.Dispose()
 
             CreateParts(imgClone, cpSrc)
+            imgClone.Dispose()
         End Sub
         Public Sub CreateParts(ByRef imgsrc As System.Drawing.Image,
                                cpSrc As SkinBoxControl)

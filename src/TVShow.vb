@@ -183,10 +183,10 @@ Public Class TVShow
                 Dim istrPart As Integer
                 If strArray.Length > 0 Then
                     For istrPart = 0 To strArray.Length - 1
-                        ' The key is upper case with spaces as underscores, so "Motor Racing" and
-                        ' "motor racing" share MOTOR_RACING. The first spelling seen is kept as
-                        ' the value.
-                        Dim lcl_category As String = strArray(istrPart).Replace(" ", "_").Trim.ToUpper
+                        ' The key is trimmed, then upper case with spaces as underscores, so "Motor
+                        ' Racing" and " motor racing" share MOTOR_RACING. The first spelling seen
+                        ' is kept as the value.
+                        Dim lcl_category As String = strArray(istrPart).Trim.Replace(" ", "_").ToUpper
                         ' Blank parts, such as the one after a trailing "/", are skipped.
                         If strArray(istrPart).Trim <> "" AndAlso Not EPGUtils.oCategories.ContainsKey(lcl_category) Then
                             EPGUtils.oCategories.Add(lcl_category, strArray(istrPart))

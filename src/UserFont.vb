@@ -25,8 +25,10 @@ Public Class UserFont
         ' example, 20 with a font height of 24 draws 8 px below y.
         Dim VertOffset As Integer = IIf(CenterVert > -1, CenterVert - Int((CoreFont.Height) / 2), 0)
         ' The shadow is drawn first so the main text lands on top of it.
-        If ShadowSize <> 0 Then g.DrawString(sTitle, CoreFont, New SolidBrush(ShadowColor), x + ShadowSize, (y + VertOffset) + ShadowSize)
-        g.DrawString(sTitle, CoreFont, New SolidBrush(IIf(Selected, SelectedColor, ForeColor)), x, (y + VertOffset))
+        Using oShadow As New SolidBrush(ShadowColor), oFore As New SolidBrush(IIf(Selected, SelectedColor, ForeColor))
+            If ShadowSize <> 0 Then g.DrawString(sTitle, CoreFont, oShadow, x + ShadowSize, (y + VertOffset) + ShadowSize)
+            g.DrawString(sTitle, CoreFont, oFore, x, (y + VertOffset))
+        End Using
     End Sub
 
     Function DrawOutline(ByRef g As Graphics, ByVal Title As String, ByRef myRect As Rectangle, Optional ByVal CenterText As Boolean = False, Optional ByVal CenterVert As Integer = -1, Optional ByVal Selected As Boolean = False) As String
@@ -40,14 +42,16 @@ Public Class UserFont
         Dim iTargRectF As RectangleF = New RectangleF(x, y + VertOffset, myRect.Width, myRect.Height)
         ' Nine copies at -2, 0 and 2 px in each direction form an outline. ShadowSize plays no
         ' part here.
-        For i As Integer = -1 To 1
-            For j As Integer = -1 To 1
-                iTargRectF.X = x + i * 2
-                iTargRectF.Y = y + VertOffset + j * 2
-                g.DrawString(tTitle, CoreFont, New SolidBrush(ShadowColor), iTargRectF)
+        Using oShadow As New SolidBrush(ShadowColor), oFore As New SolidBrush(IIf(Selected, SelectedColor, ForeColor))
+            For i As Integer = -1 To 1
+                For j As Integer = -1 To 1
+                    iTargRectF.X = x + i * 2
+                    iTargRectF.Y = y + VertOffset + j * 2
+                    g.DrawString(tTitle, CoreFont, oShadow, iTargRectF)
+                Next
             Next
-        Next
-        g.DrawString(tTitle, CoreFont, New SolidBrush(IIf(Selected, SelectedColor, ForeColor)), New RectangleF(x, y + VertOffset, myRect.Width, myRect.Height))
+            g.DrawString(tTitle, CoreFont, oFore, New RectangleF(x, y + VertOffset, myRect.Width, myRect.Height))
+        End Using
         Return tTitle
     End Function
 
@@ -61,8 +65,10 @@ Public Class UserFont
         Dim tTitle As String = GDIUtils.GetTruncatedString(g, CoreFont, Title, "..", w, myRect.Height)
         If CenterText Then x += Int((w - g.MeasureString(tTitle, CoreFont).Width) / 2)
         Dim VertOffset As Integer = IIf(CenterVert > -1, CenterVert - Int((CoreFont.Height) / 2), 0)
-        If ShadowSize <> 0 Then g.DrawString(tTitle, CoreFont, New SolidBrush(ShadowColor), New RectangleF(x + ShadowSize, (y + VertOffset) + ShadowSize, myRect.Width, myRect.Height))
-        g.DrawString(tTitle, CoreFont, New SolidBrush(IIf(Selected, SelectedColor, ForeColor)), New RectangleF(x, y + VertOffset, myRect.Width, myRect.Height))
+        Using oShadow As New SolidBrush(ShadowColor), oFore As New SolidBrush(IIf(Selected, SelectedColor, ForeColor))
+            If ShadowSize <> 0 Then g.DrawString(tTitle, CoreFont, oShadow, New RectangleF(x + ShadowSize, (y + VertOffset) + ShadowSize, myRect.Width, myRect.Height))
+            g.DrawString(tTitle, CoreFont, oFore, New RectangleF(x, y + VertOffset, myRect.Width, myRect.Height))
+        End Using
         Return tTitle
     End Function
 
@@ -87,9 +93,9 @@ Public Class UserFont
         ' Read as a whole number, so fractional sizes are lost.
         Dim tSize As Long = oXML.GetAttrLong(oNd, "size", CoreFont.Size)
         Dim tBold As Boolean = oXML.GetAttr(oNd, "bold", IIf(CoreFont.Bold, "true", "false")) = "true"
-        Dim tItalic As Boolean = oXML.GetAttr(oNd, "italic", IIf(CoreFont.Bold, "true", "false")) = "true"
-        Dim tUnderline As Boolean = oXML.GetAttr(oNd, "underline", IIf(CoreFont.Bold, "true", "false")) = "true"
-        CoreFont = New Font(tFam, tSize, IIf(tBold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Pixel)
+        Dim tItalic As Boolean = oXML.GetAttr(oNd, "italic", IIf(CoreFont.Italic, "true", "false")) = "true"
+        Dim tUnderline As Boolean = oXML.GetAttr(oNd, "underline", IIf(CoreFont.Underline, "true", "false")) = "true"
+        CoreFont = New Font(tFam, tSize, IIf(tBold, FontStyle.Bold, FontStyle.Regular) Or IIf(tItalic, FontStyle.Italic, FontStyle.Regular) Or IIf(tUnderline, FontStyle.Underline, FontStyle.Regular), GraphicsUnit.Pixel)
 
         ShadowSize = oXML.GetAttrLong(oNd, "shadowsize", ShadowSize)
         DoShadow = ShadowSize > 0

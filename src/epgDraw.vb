@@ -57,11 +57,10 @@ Module epgDraw
         Dim overlayWidth As Integer = picChanOverlay.Width
         Dim curMinute As Integer
 
-        ' With no current channel, the key at position 1 is taken only when there is more than one
-        ' channel. Otherwise nothing is drawn.
+        ' With no current channel, the first key is taken. Without channels nothing is drawn.
         If CurrentChannel = "" Then
-            If oChannels.Count > 1 Then
-                CurrentChannel = oChannels.GetKey(1)
+            If oChannels.Count > 0 Then
+                CurrentChannel = oChannels.GetKey(0)
             Else
                 Exit Sub
             End If
@@ -236,7 +235,7 @@ Module epgDraw
 
         ' Overlay regions are scaled against the small overlay height rather than the form height.
         oUFS.rgOverlay_programback.NewBounds = oUFS.rgOverlay_programback.GetNewRect(New Rectangle(0, 0, MainWidth, oUFS.epgOverlaySmall))
-        oUFS.rgOverlay_TVChannel.NewBounds = oUFS.rgSearch_Results.GetNewRect(New Rectangle(0, 0, MainWidth, oUFS.epgOverlaySmall))
+        oUFS.rgOverlay_TVChannel.NewBounds = oUFS.rgOverlay_TVChannel.GetNewRect(New Rectangle(0, 0, MainWidth, oUFS.epgOverlaySmall))
 
         oUFS.rgMain_BigTime.NewBounds = oUFS.rgMain_BigTime.GetNewRect(New Rectangle(0, 0, MainWidth, MainHeight))
         oUFS.rgMain_ProgramTime.NewBounds = oUFS.rgMain_ProgramTime.GetNewRect(New Rectangle(0, 0, MainWidth, MainHeight))
@@ -284,7 +283,9 @@ Module epgDraw
         oIPanel(0).Draw(g, oUFS.rgCB_results.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgCB_programback.NewBounds)
 
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, 0, 0, 0)), oUFS.rgMiddle_Band.NewBounds)
+        Using oBand As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+            g.FillRectangle(oBand, oUFS.rgMiddle_Band.NewBounds)
+        End Using
 
         Dim sNowShowKey As String
         Dim curMinute As Integer
@@ -396,7 +397,9 @@ Module epgDraw
         oIPanel(0).Draw(g, oUFS.rgNow_results.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgBrowse_programback.NewBounds)
 
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, 0, 0, 0)), oUFS.rgMiddle_Band.NewBounds)
+        Using oBand As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+            g.FillRectangle(oBand, oUFS.rgMiddle_Band.NewBounds)
+        End Using
 
         Dim oChan As TVChannel
         If CurrentDisplayMode = DisplayMode.ShowingNow Then
@@ -506,7 +509,9 @@ Module epgDraw
         oIPanel(0).Draw(g, oUFS.rgSearch_Results.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgBrowse_programback.NewBounds)
 
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, 0, 0, 0)), oUFS.rgMiddle_Band.NewBounds)
+        Using oBand As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+            g.FillRectangle(oBand, oUFS.rgMiddle_Band.NewBounds)
+        End Using
 
         Dim sHdr1, sHDR2 As String
 
@@ -577,7 +582,9 @@ Module epgDraw
         oIPanel(0).Draw(g, oUFS.rgBrowse_channels.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgBrowse_results.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgBrowse_programback.NewBounds)
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, 0, 0, 0)), oUFS.rgMiddle_Band.NewBounds)
+        Using oBand As New SolidBrush(Color.FromArgb(100, 0, 0, 0))
+            g.FillRectangle(oBand, oUFS.rgMiddle_Band.NewBounds)
+        End Using
 
         'Draw the times
         For i = 0 To oUFS.cMaxTimeslots - 2

@@ -63,6 +63,8 @@ Public Class frmAdvSearch
         sb1.Draw(g, Rectangle.Inflate(rc2, 5, 5))
         ' Vertically centres the icon, e.g. height 32 and icon 16 give y = 8.
         g.DrawImage(frmMain.imgIcons.Images(IIf(oCB.Checked, epgDraw.IconStore.check_on, epgDraw.IconStore.check_off)), oUFS.epgChannelPadding * 2, CInt((oCB.Height - frmMain.imgIcons.ImageSize.Height) / 2))
+        g.Dispose()
+        If Not oCB.Image Is Nothing Then oCB.Image.Dispose()
         oCB.Image = bmpCB
     End Sub
 
@@ -72,7 +74,7 @@ Public Class frmAdvSearch
             _img.Dispose()
         End If
         _img = Nothing
-        _img = New Bitmap(Me.Width, Me.Height)
+        _img = New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(_img)
         'Draw border
         Dim rcBorder As Rectangle = New Rectangle(0, 0, w, h)
@@ -87,13 +89,15 @@ Public Class frmAdvSearch
 
         ' A translucent black band across the full width, the font height tall plus padding above
         ' and below.
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), Rectangle.Inflate(New Rectangle(0, rcTitle.Top, Me.Width, oUFS.bigtime.CoreFont.Height), 0, oUFS.epgChannelPadding))
+        Using oBand As New SolidBrush(Color.FromArgb(100, Color.Black))
+            g.FillRectangle(oBand, Rectangle.Inflate(New Rectangle(0, rcTitle.Top, w, oUFS.bigtime.CoreFont.Height), 0, oUFS.epgChannelPadding))
+        End Using
 
         oUFS.bigtime.DrawOutline(g, "NOW SHOWING - POWER SEARCH", rcTitle, True, -1, True)
 
         oUFS.channel.DrawOutline(g, "KEYWORD:", New Rectangle(lbSearching.Left, txtSearch.Top, txtSearch.Left - lbSearching.Left - oUFS.epgChannelPadding, txtSearch.Height), True, -1, False)
         oUFS.channel.DrawOutline(g, "SEARCH IN:", New Rectangle(lbSearching.Left, chkProgramTitle.Top, chkProgramTitle.Left - lbSearching.Left - oUFS.epgChannelPadding, (chkProgramTitle.Height * 2)), True, -1, False)
-
+        g.Dispose()
 
         Me.picBack.Image = _img
     End Sub
@@ -152,8 +156,8 @@ Public Class frmAdvSearch
             Case Keys.Up : Me.SelectNextControl(Me.ActiveControl, False, False, False, True)
             Case Keys.Down : Me.SelectNextControl(Me.ActiveControl, True, False, False, True)
             Case Keys.Enter : DoSearch()
-            ' Hide leaves srSearched unchanged and does not dispose the form.
-            Case Keys.Escape : Me.Hide()
+            ' Close leaves srSearched unchanged, and a modal form is not disposed by it.
+            Case Keys.Escape : Me.Close()
         End Select
         Me.Refresh()
     End Sub
@@ -189,10 +193,14 @@ Public Class frmAdvSearch
 
     Private Sub LinkLabel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles LinkLabel1.Paint
         Dim sb As SkinBoxControl.SkinBox
-        sb = oCPanel(IIf(bFocus, epgDraw.PanelBackColors.Program, epgDraw.PanelBackColors.ProgramSelected))
+        sb = oCPanel(IIf(bFocus, epgDraw.PanelBackColors.ProgramSelected, epgDraw.PanelBackColors.Program))
         sb.Draw(e.Graphics, New Rectangle(0, 0, LinkLabel1.Width, LinkLabel1.Height))
         oUFS.channel.Draw(e.Graphics, LinkLabel1.Text, 0, 0, LinkLabel1.Width, True, -1, bFocus)
-        If bFocus Then e.Graphics.DrawRectangle(New Pen(oUFS.channel.SelectedColor, 2), 1, 1, LinkLabel1.Width - 1, LinkLabel1.Height - 1)
+        If bFocus Then
+            Using oFrame As New Pen(oUFS.channel.SelectedColor, 2)
+                e.Graphics.DrawRectangle(oFrame, 1, 1, LinkLabel1.Width - 1, LinkLabel1.Height - 1)
+            End Using
+        End If
     End Sub
 
     Private Sub LinkLabel1_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel1.Enter

@@ -58,7 +58,7 @@ Public Class frmBrowseCategory
                 oShow = oShows(CurrentShow)
                 If oShow.ChannelKey <> "" Then
                     If oChannels.ContainsKey(oShow.ChannelKey) Then
-                        oChan = oChannels(CurrentChannel)
+                        oChan = oChannels(oShow.ChannelKey)
                     End If
                 End If
             End If
@@ -74,6 +74,7 @@ Public Class frmBrowseCategory
         PaintDlgBackground(gBitmap, w, h, "BROWSE BY CATEGORY", "HIT <ENTER> TO SEARCH - <ESC> TO EXIT", "", Color.DarkRed)
         Dim offL As Integer = 30, offh As Integer = 120
         oUFS.programme_title.DrawOutline(gBitmap, "Categories:", New Rectangle(offL, 90, offh, 40), False, -1, False)
+        gBitmap.Dispose()
         picBackground.Image = _img
     End Sub
     Public Function GetNominatedCategoryList() As String()

@@ -53,26 +53,26 @@ Public Class frmDlg
     End Sub
 
     ''' <summary>
-    ''' For a full 576x288 repaint with a padding of 4 and a row height of 30: header (8, 8, 560,
-    ''' 30), inner header (16, 16, 544, 14), message from y = 46 with a height of 242, footer at y =
-    ''' 254.
+    ''' The layout follows the picture box, whatever part is repainted. For 576x288 with a padding
+    ''' of 4 and a row height of 30: header (8, 8, 560, 30), inner header (16, 16, 544, 14), message
+    ''' from y = 46 with a height of 242, footer at y = 254.
     ''' </summary>
     Private Sub picMessage_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picMessage.Paint
 
-        Dim rHdr As New Rectangle(EPGUtils.oUFS.epgChannelPadding * 2, EPGUtils.oUFS.epgChannelPadding * 2, e.ClipRectangle.Width - (4 * EPGUtils.oUFS.epgChannelPadding), EPGUtils.oUFS.epgChannelHeight)
+        Dim rHdr As New Rectangle(EPGUtils.oUFS.epgChannelPadding * 2, EPGUtils.oUFS.epgChannelPadding * 2, picMessage.ClientRectangle.Width - (4 * EPGUtils.oUFS.epgChannelPadding), EPGUtils.oUFS.epgChannelHeight)
         Dim rHdrIn As Rectangle = Rectangle.Inflate(rHdr, EPGUtils.oUFS.epgChannelPadding * -2, EPGUtils.oUFS.epgChannelPadding * -2)
-        Dim rProgram As New Rectangle(rHdrIn.X, EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 4), rHdrIn.Width, (e.ClipRectangle.Height - (EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 4))))
-        Dim rFooter As New Rectangle(rHdrIn.X, e.ClipRectangle.Height - (1 * EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 1)), rHdrIn.Width, EPGUtils.oUFS.epgChannelHeight)
+        Dim rProgram As New Rectangle(rHdrIn.X, EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 4), rHdrIn.Width, (picMessage.ClientRectangle.Height - (EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 4))))
+        Dim rFooter As New Rectangle(rHdrIn.X, picMessage.ClientRectangle.Height - (1 * EPGUtils.oUFS.epgChannelHeight + (EPGUtils.oUFS.epgChannelPadding * 1)), rHdrIn.Width, EPGUtils.oUFS.epgChannelHeight)
 
         Select Case CurrentDlgMode
             Case DlgMode.dlg_Error
-                EPGUtils.oDlgErr_Back.Draw(e.Graphics, e.ClipRectangle)
+                EPGUtils.oDlgErr_Back.Draw(e.Graphics, picMessage.ClientRectangle)
                 EPGUtils.oDlgErr_Hdr.Draw(e.Graphics, rHdr)
             Case DlgMode.dlg_Info
-                EPGUtils.oDlgOk_Back.Draw(e.Graphics, e.ClipRectangle)
+                EPGUtils.oDlgOk_Back.Draw(e.Graphics, picMessage.ClientRectangle)
                 EPGUtils.oDlgOk_Hdr.Draw(e.Graphics, rHdr)
             Case DlgMode.dlg_Question
-                EPGUtils.oDlgQuestion_Back.Draw(e.Graphics, e.ClipRectangle)
+                EPGUtils.oDlgQuestion_Back.Draw(e.Graphics, picMessage.ClientRectangle)
                 EPGUtils.oDlgQuestion_Hdr.Draw(e.Graphics, rHdr)
         End Select
 

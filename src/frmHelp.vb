@@ -65,7 +65,7 @@ Public Class frmHelp
         lngSpacing = 35
 
         Try
-            For i = 0 To Pages.Length - 1
+            For i = 0 To Pages.GetUpperBound(0)
                 EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 0), New Rectangle(lngEBol, i * lngSpacing + lngEPageNameWidth, lngEWidth, lngSpacing), False, -1, True)
                 EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 1), New Rectangle(lngEPageTab, i * lngSpacing + lngEPageNameWidth, lngEPageNameTab, lngSpacing), False, -1, False)
                 EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 2), New Rectangle(lngEPageTab, i * lngSpacing + lngEPageNameWidth, lngEPageNameTab, lngSpacing), False, -1, True)
@@ -99,7 +99,8 @@ Public Class frmHelp
         rHdr.Y = rHdr.Top + (EPGUtils.oUFS.epgChannelPadding * 2)
 
         ' Alpha 100 of 255 gives a translucent dark strip across the full width behind the title.
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), Rectangle.Inflate(New Rectangle(0, rHdr.Top, Me.Width, EPGUtils.oUFS.bigtime.CoreFont.Height), 0, EPGUtils.oUFS.epgChannelPadding))
+        Dim oBand As New SolidBrush(Color.FromArgb(100, Color.Black))
+        g.FillRectangle(oBand, Rectangle.Inflate(New Rectangle(0, rHdr.Top, Me.Width, EPGUtils.oUFS.bigtime.CoreFont.Height), 0, EPGUtils.oUFS.epgChannelPadding))
         EPGUtils.oUFS.bigtime.DrawOutline(g, "NOW SHOWING HELP", rHdr, True, -1, True)
         Select Case CurrentPage
             Case 1
@@ -114,13 +115,15 @@ Public Class frmHelp
         Dim rPageHdr As Rectangle = New Rectangle(0, Me.Height - EPGUtils.oUFS.bigtime.CoreFont.Height - 50, Me.Width, EPGUtils.oUFS.bigtime.CoreFont.Height)
 
         Dim rPageHdrBack As Rectangle = Rectangle.Inflate(rPageHdr, 0, EPGUtils.oUFS.epgChannelPadding)
-        g.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), rPageHdrBack)
+        g.FillRectangle(oBand, rPageHdrBack)
+        oBand.Dispose()
 
         rPageHdrBack.Y += 7
         EPGUtils.oUFS.channel.DrawOutline(g, String.Format("<<  DISPLAYING PAGE {0}/{1}  >>", CurrentPage, MaxPage), rPageHdrBack, True, -1, False)
 
         rPageHdrBack.Y += 40
         EPGUtils.oUFS.results_programme_title.Draw(g, String.Format("USE ARROW KEYS <LEFT/RIGHT> TO CHANGE PAGE - ANY OTHER KEY TO EXIT", CurrentPage + 1, MaxPage), rPageHdrBack, True, -1, False)
+        g.Dispose()
 
         picBack.Image = _img
     End Sub

@@ -41,7 +41,7 @@ Partial Class frmRecord
         If CurrentShow <> "" AndAlso oShows.ContainsKey(CurrentShow) = True Then
             cs = oShows(CurrentShow)
             If cs.ChannelKey <> "" AndAlso oChannels.ContainsKey(cs.ChannelKey) = True Then
-                ct = oChannels(CurrentChannel)
+                ct = oChannels(cs.ChannelKey)
             End If
         End If
 
@@ -52,8 +52,9 @@ Partial Class frmRecord
         _img = New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(_img)
 
-        ' The third line of help text is blank only when both the priority and the profile are -1.
-        If ssControl.SelectedPriority = -1 AndAlso ssControl.SelectedProfile = -1 Then
+        ' The third line of help text is blank when the priority or the profile is -1, as the rows
+        ' it speaks of are then not drawn.
+        If ssControl.SelectedPriority = -1 OrElse ssControl.SelectedProfile = -1 Then
             epgDraw.PaintDlgBackground(g, w, h, "ADVANCED RECORD", "HIT 'R' TO RECORD - <ESC> TO EXIT", "", Color.DarkRed)
         Else
             epgDraw.PaintDlgBackground(g, w, h, "ADVANCED RECORD", "HIT 'R' TO RECORD - <ESC> TO EXIT", "ARROW KEYS CHANGE COMPRESSION/PRIORITY", Color.DarkRed)
@@ -86,17 +87,19 @@ Partial Class frmRecord
         oUFS.programme_title.Draw(g, ct.MapChannel.ToString & " : " & ct.LongTitle, New Rectangle(X, 190, WW, 30), False, -1, False)
 
         If ssControl.SelectedPriority <> -1 AndAlso ssControl.SelectedProfile <> -1 Then
-            g.FillRectangle(New SolidBrush(Color.FromArgb(40, 0, 0)), New Rectangle(X, 220, WW, boxHeight))
-            g.FillRectangle(New SolidBrush(Color.FromArgb(40, 0, 0)), New Rectangle(X, 260, WW, boxHeight))
-            ' The black strip covers x 450 to 550, where the arrow icons sit at x 470 and 500. The
-            ' value text is clipped to WW - 100 = 300 pixels, so it ends at x 450 and stays clear
-            ' of the strip.
-            g.FillRectangle(New SolidBrush(Color.FromArgb(0, 0, 0)), New Rectangle(X + 300, 220, WW - 300, boxHeight))
-            g.FillRectangle(New SolidBrush(Color.FromArgb(0, 0, 0)), New Rectangle(X + 300, 260, WW - 300, boxHeight))
-            g.DrawRectangle(New Pen(Color.DarkGray, 2), New Rectangle(X, 220, WW, boxHeight))
-            g.DrawRectangle(New Pen(Color.DarkGray, 2), New Rectangle(X, 260, WW, boxHeight))
-            g.DrawRectangle(New Pen(Color.DarkGray, 2), New Rectangle(X + 300, 220, WW - 300, boxHeight))
-            g.DrawRectangle(New Pen(Color.DarkGray, 2), New Rectangle(X + 300, 260, WW - 300, boxHeight))
+            Using oBox As New SolidBrush(Color.FromArgb(40, 0, 0)), oStrip As New SolidBrush(Color.FromArgb(0, 0, 0)), oFrame As New Pen(Color.DarkGray, 2)
+                g.FillRectangle(oBox, New Rectangle(X, 220, WW, boxHeight))
+                g.FillRectangle(oBox, New Rectangle(X, 260, WW, boxHeight))
+                ' The black strip covers x 450 to 550, where the arrow icons sit at x 470 and
+                ' 500. The value text is clipped to WW - 100 = 300 pixels, so it ends at x 450
+                ' and stays clear of the strip.
+                g.FillRectangle(oStrip, New Rectangle(X + 300, 220, WW - 300, boxHeight))
+                g.FillRectangle(oStrip, New Rectangle(X + 300, 260, WW - 300, boxHeight))
+                g.DrawRectangle(oFrame, New Rectangle(X, 220, WW, boxHeight))
+                g.DrawRectangle(oFrame, New Rectangle(X, 260, WW, boxHeight))
+                g.DrawRectangle(oFrame, New Rectangle(X + 300, 220, WW - 300, boxHeight))
+                g.DrawRectangle(oFrame, New Rectangle(X + 300, 260, WW - 300, boxHeight))
+            End Using
             oUFS.programme_title.Draw(g, CStr(ssControl.recProfile.GetByIndex(ssControl.SelectedProfile)), New Rectangle(X, 225, WW - 100, boxHeight), True, -1, False)
             oUFS.programme_title.Draw(g, CStr(ssControl.recPriority.GetByIndex(ssControl.SelectedPriority)), New Rectangle(X, 265, WW - 100, boxHeight), True, -1, False)
             ' Centres the icons vertically in the 30-pixel boxes. For example, 16-pixel icons give
@@ -108,6 +111,7 @@ Partial Class frmRecord
             g.DrawImage(frmMain.imgIcons.Images(8), 470, iconY + 260)
             g.DrawImage(frmMain.imgIcons.Images(9), 500, iconY + 260)
         End If
+        g.Dispose()
 
         picBackground.Image = _img
 
@@ -120,7 +124,7 @@ Partial Class frmRecord
         If CurrentShow <> "" AndAlso oShows.ContainsKey(CurrentShow) = True Then
             cs = oShows(CurrentShow)
             If cs.ChannelKey <> "" AndAlso oChannels.ContainsKey(cs.ChannelKey) = True Then
-                ct = oChannels(CurrentChannel)
+                ct = oChannels(cs.ChannelKey)
             End If
         End If
 

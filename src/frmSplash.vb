@@ -14,19 +14,21 @@ Public Class frmSplash
   Private Sub picLoading_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles picLoading.Paint
     ' Paint errors are swallowed so a drawing failure cannot stop the splash.
     Try
-      GDIUtils.DrawShadowText(e.Graphics, New Font("Tahoma", 12, FontStyle.Bold, GraphicsUnit.Pixel), strLoadingText.ToUpper, Color.White, Color.Black, 40, 85, 297, True)
+      Dim oFont As New Font("Tahoma", 12, FontStyle.Bold, GraphicsUnit.Pixel)
+      GDIUtils.DrawShadowText(e.Graphics, oFont, strLoadingText.ToUpper, Color.White, Color.Black, 40, 85, 297, True)
 
       ' The bar sits 30 pixels in from each side and 30 above the bottom; at width 383 it is 323
       ' wide.
       Dim rc As Rectangle = New Rectangle(30, picLoading.Height - 30, Me.Width - 60, 20)
       With e.Graphics
         Dim rcX As Rectangle = rc
-        .FillRectangle(New SolidBrush(Color.Black), rcX)
+        .FillRectangle(Brushes.Black, rcX)
 
         rcX.Y += 2
-        GDIUtils.DrawShadowText(e.Graphics, New Font("Tahoma", 12, FontStyle.Bold, GraphicsUnit.Pixel), VersionString & " : " & VersionDate, Color.White, Color.Black, rcX.X, rcX.Y, rcX.Width, True)
+        GDIUtils.DrawShadowText(e.Graphics, oFont, VersionString & " : " & VersionDate, Color.White, Color.Black, rcX.X, rcX.Y, rcX.Width, True)
 
       End With
+      oFont.Dispose()
     Catch ex As Exception
 
     End Try

@@ -36,7 +36,9 @@ Public Class frmSrch
       ' 8 further down to Y 16.
       Dim rcChBar As System.Drawing.Rectangle = Rectangle.Inflate(rcSkin, -oUFS.epgChannelPadding * 2, -oUFS.epgChannelPadding * 2)
       rcChBar.Height = oUFS.epgChannelHeight : rcChBar.Y += oUFS.epgChannelPadding * 2
-      .FillRectangle(New System.Drawing.SolidBrush(Color.FromArgb(100, Color.Black)), Rectangle.Inflate(New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height), 0, oUFS.epgChannelPadding))
+      Using oBand As New System.Drawing.SolidBrush(Color.FromArgb(100, Color.Black))
+        .FillRectangle(oBand, Rectangle.Inflate(New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height), 0, oUFS.epgChannelPadding))
+      End Using
       Dim rcTemp As System.Drawing.Rectangle = Rectangle.Inflate(New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height), 0, 0)
       oUFS.bigtime.DrawOutline(g, "NOW SHOWING - BASIC SEARCH", rcTemp, True, -1, True)
       rcTemp.Y = rcTemp.Height + rcTemp.Height + 20
@@ -45,6 +47,7 @@ Public Class frmSrch
       oUFS.channel.DrawOutline(g, "PRESS <ENTER> TO SEARCH - <ESC> TO EXIT", rcTemp, True, -1, False)
       picLoading.Image = _Img : picLoading.Invalidate()
     End With
+    g.Dispose()
   End Sub
 
   Private Sub frmSrch_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown

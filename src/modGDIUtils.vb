@@ -8,8 +8,8 @@ Module GDIUtils
 
     ''' <summary>
     ''' Text narrower than maxwidth comes back unchanged. Otherwise the text is measured in a box
-    ''' maxwidth wide and one line high (Font.Height + 1 by default). The characters that fit get
-    ''' sTruncateString appended.
+    ''' maxwidth less the width of sTruncateString wide and one line high (Font.Height + 1 by
+    ''' default). The characters that fit get sTruncateString appended.
     ''' </summary>
     Public Function GetTruncatedString(ByRef g As Graphics, ByRef oFont As Font, ByVal sString As String, ByVal sTruncateString As String, ByVal maxwidth As Integer, Optional ByVal maxheight As Integer = -1) As String
         Dim testwidth As Integer
@@ -24,7 +24,7 @@ Module GDIUtils
             Return sString
         Else
             tmpheight = (IIf(maxheight = -1, oFont.Height + 1, maxheight))
-            g.MeasureString(sString, oFont, New SizeF(maxwidth, tmpheight), StringFormat.GenericDefault, charsfit, linesfit)
+            g.MeasureString(sString, oFont, New SizeF(Math.Max(maxwidth - truncwidth, 1), tmpheight), StringFormat.GenericDefault, charsfit, linesfit)
             Return sString.Substring(0, charsfit) & sTruncateString
         End If
     End Function
@@ -38,8 +38,10 @@ Module GDIUtils
         End If
 
         ' The shadow is drawn first, 3 pixels down and right, so the main text overlays it.
-        g.DrawString(tmps, sFont, New SolidBrush(sFontShadowColor), x + 3, y + 3)
-        g.DrawString(tmps, sFont, New SolidBrush(sFontColor), x, y)
+        Using oShadow As New SolidBrush(sFontShadowColor), oFore As New SolidBrush(sFontColor)
+            g.DrawString(tmps, sFont, oShadow, x + 3, y + 3)
+            g.DrawString(tmps, sFont, oFore, x, y)
+        End Using
     End Sub
     Public Sub DrawShadowText(ByRef g As Graphics, ByVal oFont As UserFont, ByVal Title As String, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, Optional ByVal CenterText As Boolean = False, Optional ByVal CenterVert As Integer = -1)
         Dim tmps As String

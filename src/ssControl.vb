@@ -88,7 +88,7 @@ Module ssControl
                         SelectedProfile = -1
                         SelectedPriority = -1
                     Case Else
-                        UseShowShifter = False
+                        UseDGShow = False
                         DGShowFullPath = ""
                         recPriority.Clear()
                         recPriority.Add("C", "STANDARD RECORDING")
@@ -121,14 +121,14 @@ Module ssControl
             sFile = sFile
             oProc.StartInfo = oPI
             oPI.FileName = sFile
-            sPrior = "22"
+            sPrior = CStr(recPriority.GetKey(SelectedPriority))
             sCompression = CStr(recProfile.GetKey(SelectedProfile))
             oPI.Arguments = GetDGParams_v2(oShw, oCh, sCompression, Replace(sPrior, "C", ""))
             oPI.UseShellExecute = True
             oPI.ErrorDialog = True
 
             If oProc.Start Then
-                oProc.WaitForExit(3000)
+                oProc.WaitForExit()
 
                 Select Case oProc.ExitCode
                     Case 1
@@ -169,7 +169,7 @@ Module ssControl
             oPI.ErrorDialog = False
 
             If oProc.Start Then
-                oProc.WaitForExit(3000)
+                oProc.WaitForExit()
 
                 Select Case oProc.ExitCode
                     Case 1
@@ -388,8 +388,11 @@ Module ssControl
                                 bDone = True
                                 LaunchResultDlg("Scheduled Show Via Showshifter", "Added Request for " & dStartTime.ToString & vbCrLf & oSShow.Title, "Press <Space> to Continue")
                             Catch ex As Exception
+                                bDone = False
                                 LaunchErrorDlg("Unable To Schedule Show", "Your Recording Request Failed - " & vbCrLf & vbCrLf & ex.Message, "Press <Space> to Continue")
                             End Try
+                        Else
+                            bDone = False
                         End If
                         oSSDev = Nothing
                     End If
@@ -427,11 +430,15 @@ Module ssControl
                                 oSShow.Scheduled = False
                                 bDone = True
                             Else
+                                bDone = False
                                 LaunchErrorDlg("Unable to Remove Recording", "There was an error removing this Scheduled Recording from Showshifter for : " & dStartTime.ToString & vbCrLf & oSShow.Title & vbCrLf & vbCrLf & "Please Goto Showshifter Scheduled Recordings Page to Resolve", "Press <Space> to Continue")
                             End If
                         Catch ex As Exception
+                            bDone = False
                             LaunchErrorDlg("Unable to Remove Recording", "There was an error removing this Scheduled Recording from Showshifter for : " & dStartTime.ToString & vbCrLf & oSShow.Title & vbCrLf & vbCrLf & "Please Goto Showshifter Scheduled Recordings Page to Resolve" & vbCrLf & vbCrLf & "Err:" & ex.Message, "Press <Space> to Continue")
                         End Try
+                    Else
+                        bDone = False
                     End If
                     oSSDev = Nothing
                 End If

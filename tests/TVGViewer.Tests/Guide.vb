@@ -125,8 +125,6 @@ Public Module Guide
     ''' Writes the test config again and reloads the guide from it, as after a start.
     ''' </summary>
     Public Sub Reload()
-        ' Only DS1 and DS2 set UseDGShow; a start has it False.
-        ssControl.UseDGShow = False
         File.WriteAllText("EPGConfig.xml", Config(Nothing))
         Ui(Sub() InitializeEPG(False))
     End Sub
@@ -210,6 +208,16 @@ Public Module Guide
         DialogKey(Of frmDlg)(answerKey)
         Finish(ar)
         Return sText
+    End Function
+
+    ''' <summary>
+    ''' The image as PNG bytes, to compare two drawings.
+    ''' </summary>
+    Public Function Png(ByVal oImage As Image) As Byte()
+        Using ms As New MemoryStream
+            oImage.Save(ms, Imaging.ImageFormat.Png)
+            Return ms.ToArray()
+        End Using
     End Function
 
     Public Function ShowOn(ByVal iChannel As Integer, ByVal dAt As Date) As TVShow

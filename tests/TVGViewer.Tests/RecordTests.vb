@@ -171,7 +171,16 @@ Public Class RecordTests
                                                      Finish(ar)
                                                      Return sText
                                                  End Function
+            ' A DGShow slower than three seconds is waited for, and is sent the chosen priority.
+            Dim sDGShow As String = ssControl.DGShowFullPath
+            Dim sSlow As String = Path.Combine(Folder, "slowdgshow.sh")
+            File.WriteAllText(sSlow, "#!/bin/sh" & vbLf & "echo ""$*"" > dgshow-args.txt" & vbLf & "sleep 4" & vbLf & "exec mono """ & sDGShow & """ ""$@""" & vbLf)
+            Process.Start("chmod", "+x " & sSlow).WaitForExit()
+            ssControl.DGShowFullPath = sSlow
+            ssControl.SelectedPriority = 1
             Assert.StartsWith("Scheduled Show Via DGShow 2", Run(Sub() ExecDGShowCommandLine(oShow, oChannel)))
+            Assert.EndsWith("::23::CP01", File.ReadAllText("dgshow-args.txt").Trim())
+            ssControl.DGShowFullPath = sDGShow
             Assert.Contains("Scheduling Conflict", Run(Sub() ExecDGShowCommandLine(oShow, oChannel)))
             Assert.Contains("Showshifter Returned Error", Run(Sub() ExecDGShowCommandLine(oShow, oUnknown)))
             Assert.StartsWith("Removed Schedule Via DGShow 2", Run(Sub() ExecDGShowRemoveRecording(oShow, oChannel)))
@@ -209,6 +218,9 @@ Public Class RecordTests
             Assert.Equal({"C", "C1"}, ssControl.recPriority.Keys.Cast(Of String)())
             Assert.Equal({"USE DEFAULT PROFILE"}, ssControl.recProfile.Values.Cast(Of String)())
             Assert.Equal(0, ssControl.BufferStart)
+            Scheduling("<scheduling interface=""DS2"" />")
+            Scheduling("<scheduling interface=""SS2"" />")
+            Assert.False(ssControl.UseDGShow)
         Finally
             Reload()
         End Try

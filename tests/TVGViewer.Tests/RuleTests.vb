@@ -127,6 +127,16 @@ Public Class RuleTests
             ssControl.sFavorites = sFavorites
             ssControl.sReminders = sReminders
         End Try
+        ' A title may hold any letter, é too: one show gives one result line.
+        Dim oCafe As New TVShow With {.Key = "s999", .Title = "Caf" & ChrW(233) & " Night", .StartTime = BaseHour}
+        oShows.Add(oCafe.Key, oCafe)
+        Try
+            Assert.Equal(1, SearchShows("caf" & ChrW(233)))
+            Assert.Equal({"s999"}, olSearchResults.Keys)
+            Assert.Equal(1, srResults)
+        Finally
+            oShows.Remove(oCafe.Key)
+        End Try
     End Sub
 
     <Fact>
@@ -166,6 +176,35 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SkinBoxRepaintsItsBackgroundAfterAResizeOrNewSlices()
+        Dim onPaint As Reflection.MethodInfo = GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Using oMaster As New Bitmap(40, 200), oBox As New SkinBoxControl With {.Size = New Size(40, 40), .PartHeight = 40, .ShiftColors = True}
+            Using g As Graphics = Graphics.FromImage(oMaster)
+                g.Clear(Color.White)
+            End Using
+            oBox.MasterImage = oMaster
+            Dim Paint As Func(Of Bitmap) = Function()
+                                               Dim b As New Bitmap(oBox.Width, oBox.Height)
+                                               Using g As Graphics = Graphics.FromImage(b)
+                                                   onPaint.Invoke(oBox, New Object() {New PaintEventArgs(g, oBox.ClientRectangle)})
+                                               End Using
+                                               Return b
+                                           End Function
+            Paint()
+            oBox.Size = New Size(100, 100)
+            Assert.Equal(255, CInt(Paint().GetPixel(90, 90).A))
+            ' DrawExternal cuts the slices again for the new shift; the next paint shows them.
+            oBox.RedShift = 0
+            Using b As New Bitmap(10, 10)
+                Dim g As Graphics = Graphics.FromImage(b)
+                oBox.DrawExternal(g, 10, 10)
+                g.Dispose()
+            End Using
+            Assert.Equal(Color.FromArgb(255, 0, 255, 255), Paint().GetPixel(50, 50))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HexColoursLoseEveryMarkerAndRejectOtherText()
         Assert.Equal(16744448, GDIUtils.HexToInt("#FF8000"))
         Assert.Equal(16, GDIUtils.HexToInt("0x10"))
@@ -179,6 +218,7 @@ Public Class RuleTests
         Dim oSS As New SiteScraper
         Assert.Equal("s123", oSS.GetStringBetweenSimple("desc [EPG:s123] more]", "[EPG:", "]"))
         Assert.Equal("", oSS.GetStringBetweenSimple("no tag", "[EPG:", "]"))
+        Assert.Equal("", oSS.GetStringBetweenSimple("empty [EPG:] tag]", "[EPG:", "]"))
         Assert.Equal("rest", oSS.GetStringBetweenSimple("a<b>rest", "<b>", "</b>"))
         Assert.Equal("2", oSS.GetStringBetween("<i>1</i><ul><i>2</i>", "<ul>", "<i>", "</i>"))
         Assert.Equal({Nothing, "a", "b", "c"}, oSS.GetStringsBetween("x<ul><li>a</li><li>b<li>c</ul><li>d", "<ul>", "</ul>", "<li>", "</li>"))

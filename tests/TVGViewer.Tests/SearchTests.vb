@@ -35,6 +35,8 @@ Public Class SearchTests
         Ui(Sub() CurrentDisplayMode = DisplayMode.Overlay)
         Dim ar As IAsyncResult = Begin(Keys.S Or Keys.Control)
         Dim oForm As frmAdvSearch = Dialog(Of frmAdvSearch)()
+        ' The background is drawn at the size the guide gives the form.
+        Assert.Equal(New Size(600, 420), Ui(Function() oForm.picBack.Image.Size))
         Ui(Sub() oForm.txtSearch.Focus())
         DialogKey(Of frmAdvSearch)(Keys.Down, False)
         Assert.False(Ui(Function() oForm.txtSearch.Focused))

@@ -10,6 +10,9 @@ Public Class StartTests
     Public Sub StartLoadsListingsAndOpensOverlayOnTheRecordersChannel()
         ' The run started by Guide: frmSplash as Sub Main runs it, on the stand-in's first channel.
         Assert.Equal("Overlay True one.test 3 145 LOADING COMPLETE", Loaded)
+        ' Once read, the listings file is let go, so new listings can be written while it runs.
+        Reload()
+        File.WriteAllText("listings.xml", File.ReadAllText("listings.xml"))
     End Sub
 
     <Fact>

@@ -162,6 +162,28 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub ACollapsedGuideKeepsItsBuffersUntilItOpensAgain()
+        Dim oSize As Size = Ui(Function() frmMain.Size)
+        Ui(Sub()
+               CurrentDisplayMode = DisplayMode.Browse
+               frmMain.RePaintMain()
+           End Sub)
+        Dim oLast As Size = frmMain.iLastSize
+        Try
+            Ui(Sub()
+                   frmMain.Height = 8
+                   frmMain.CheckSizes()
+               End Sub)
+            Assert.Equal(oLast, frmMain.iLastSize)
+        Finally
+            Ui(Sub()
+                   frmMain.Size = oSize
+                   frmMain.CheckSizes()
+               End Sub)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsAndAnyKeyCloses()
         Dim ar As IAsyncResult = Begin(Keys.A)
         Dim oAbout As frmAbout = DialogKey(Of frmAbout)(Keys.M)
@@ -180,5 +202,16 @@ Public Class ViewTests
             Finish(ar)
             Assert.Equal(k = Keys.Y OrElse k = Keys.Enter OrElse k = Keys.Space, bOk)
         Next
+        ' A part repainted alone, as after another window covered it, is laid out as in the whole.
+        Dim onPaint As MethodInfo = GetType(frmDlg).GetMethod("picMessage_Paint", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim Drawn As Func(Of Rectangle, Byte()) = Function(rPart) Ui(Function()
+                                                                         Using oDlg As New frmDlg, b As New Bitmap(oDlg.picMessage.Width, oDlg.picMessage.Height)
+                                                                             Using g As Graphics = Graphics.FromImage(b)
+                                                                                 onPaint.Invoke(oDlg, New Object() {oDlg.picMessage, New PaintEventArgs(g, rPart)})
+                                                                             End Using
+                                                                             Return Png(b)
+                                                                         End Using
+                                                                     End Function)
+        Assert.Equal(Drawn(New Rectangle(0, 0, 576, 288)), Drawn(New Rectangle(0, 0, 200, 100)))
     End Sub
 End Class
