@@ -100,8 +100,8 @@ Partial Public Class SkinBoxControl
         Get
             Return mvarBlueShift
         End Get
-        Set(In_Renamed As Single)
-            mvarBlueShift = In_Renamed
+        Set(value As Single)
+            mvarBlueShift = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -110,8 +110,8 @@ Partial Public Class SkinBoxControl
         Get
             Return mvarAlphaShift
         End Get
-        Set(In_Renamed As Single)
-            mvarAlphaShift = In_Renamed
+        Set(value As Single)
+            mvarAlphaShift = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -130,10 +130,10 @@ Partial Public Class SkinBoxControl
         Get
             Return mvarMasterImage
         End Get
-        Set(In_Renamed As System.Drawing.Image)
+        Set(value As System.Drawing.Image)
             ' Clearing the cut skin image forces FixSkinImage to cut it again from the new master.
             ' PartHeight and CurrentSkin do the same.
-            mvarMasterImage = In_Renamed
+            mvarMasterImage = value
             mvarSkinImage = Nothing
             SkinDirty = True
             Invalidate()
@@ -144,8 +144,8 @@ Partial Public Class SkinBoxControl
         Get
             Return mvarPartHeight
         End Get
-        Set(In_Renamed As Integer)
-            mvarPartHeight = In_Renamed
+        Set(value As Integer)
+            mvarPartHeight = value
             mvarSkinImage = Nothing
             SkinDirty = True
             Invalidate()
@@ -156,8 +156,8 @@ Partial Public Class SkinBoxControl
         Get
             Return mvarCurrentSkin
         End Get
-        Set(In_Renamed As SkinType)
-            mvarCurrentSkin = In_Renamed
+        Set(value As SkinType)
+            mvarCurrentSkin = value
             mvarSkinImage = Nothing
             SkinDirty = True
             Invalidate()
@@ -168,9 +168,9 @@ Partial Public Class SkinBoxControl
         Get
             SX1 = mvarSX1
         End Get
-        Set(In_Renamed As Integer)
+        Set(value As Integer)
             ' Grid changes keep the cut skin image and only mark the slices for re-splitting.
-            mvarSX1 = In_Renamed
+            mvarSX1 = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -180,8 +180,8 @@ Partial Public Class SkinBoxControl
         Get
             SX2 = mvarSX2
         End Get
-        Set(In_Renamed As Integer)
-            mvarSX2 = In_Renamed
+        Set(value As Integer)
+            mvarSX2 = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -191,8 +191,8 @@ Partial Public Class SkinBoxControl
         Get
             SX3 = mvarSX3
         End Get
-        Set(In_Renamed As Integer)
-            mvarSX3 = In_Renamed
+        Set(value As Integer)
+            mvarSX3 = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -202,8 +202,8 @@ Partial Public Class SkinBoxControl
         Get
             SY1 = mvarSY1
         End Get
-        Set(In_Renamed As Integer)
-            mvarSY1 = In_Renamed
+        Set(value As Integer)
+            mvarSY1 = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -213,8 +213,8 @@ Partial Public Class SkinBoxControl
         Get
             SY2 = mvarSY2
         End Get
-        Set(In_Renamed As Integer)
-            mvarSY2 = In_Renamed
+        Set(value As Integer)
+            mvarSY2 = value
             SkinDirty = True
             Invalidate()
         End Set
@@ -224,8 +224,8 @@ Partial Public Class SkinBoxControl
         Get
             SY3 = mvarSY3
         End Get
-        Set(In_Renamed As Integer)
-            mvarSY3 = In_Renamed
+        Set(value As Integer)
+            mvarSY3 = value
             SkinDirty = True
             Invalidate()
         End Set
