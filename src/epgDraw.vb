@@ -25,8 +25,7 @@ Module epgDraw
     End Enum
 
     ''' <summary>
-    ''' The order here must stay in step with the image list: DrawCurrentShow indexes the images
-    ''' directly as 5, 6 and 7 for heart, pegged and scheduled.
+    ''' The order here must stay in step with the image list: each value is an image's index.
     ''' </summary>
     Public Enum IconStore
         more_left
@@ -117,18 +116,16 @@ Module epgDraw
     End Sub
 
     Sub CreateSkinPanels()
-        ' The literal indices match the PanelBackColors values, so Program is 1 and
-        ' FavoriteSelected is 7 even though the lines are not in that order.
-        oCPanel(0) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.channel_Back)
-        oCPanel(2) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.favorite_Back)
-        oCPanel(1) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.programme_Back)
-        oCPanel(3) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.reminder_Back)
-        oCPanel(4) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.scheduled_Back)
-        oCPanel(5) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.channel_Back_Selected)
-        oCPanel(7) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.favorite_Back_Selected)
-        oCPanel(6) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.programme_Back_Selected)
-        oCPanel(8) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.reminder_Back_Selected)
-        oCPanel(9) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.scheduled_Back_Selected)
+        oCPanel(PanelBackColors.Channel) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.channel_Back)
+        oCPanel(PanelBackColors.Favorite) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.favorite_Back)
+        oCPanel(PanelBackColors.Program) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.programme_Back)
+        oCPanel(PanelBackColors.Reminder) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.reminder_Back)
+        oCPanel(PanelBackColors.Scheduled) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.scheduled_Back)
+        oCPanel(PanelBackColors.ChannelSelected) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.channel_Back_Selected)
+        oCPanel(PanelBackColors.FavoriteSelected) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.favorite_Back_Selected)
+        oCPanel(PanelBackColors.ProgramSelected) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.programme_Back_Selected)
+        oCPanel(PanelBackColors.ReminderSelected) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.reminder_Back_Selected)
+        oCPanel(PanelBackColors.ScheduledSelected) = frmMySplash.SkinBoxControl1.CreateSkinBox(oUFS.scheduled_Back_Selected)
         ' CurrentSkin applies to every CreateSkinBox call after it, so this order matters: the ten
         ' panels take the skin already current, the dialog backgrounds get Bevel, and the inner
         ' panel and dialog headers get Inset.
@@ -877,9 +874,9 @@ Module epgDraw
             ' The mask's fields are {0} title, {1} start time, {2} duration and {3} channel key.
             sTitle = String.Format(tMask, oShw.Title, oShw.StartTime, oShw.Duration, oShw.ChannelKey)
         End If
-        ' The title is drawn only when the box is wider than panel 0's two top corner images, so
-        ' narrow slivers show no text.
-        If rDst.Width > (oCPanel(0).RightTopImage.Width + oCPanel(0).LeftTopImage.Width) Then
+        ' The title is drawn only when the box is wider than the channel panel's two top corner
+        ' images, so narrow slivers show no text.
+        If rDst.Width > (oCPanel(PanelBackColors.Channel).RightTopImage.Width + oCPanel(PanelBackColors.Channel).LeftTopImage.Width) Then
             oUFS.results_programme_title.Draw(g, sTitle, rDst.X + oUFS.epgShowPadding + IIf(bStartBefore, imgIcons.ImageSize.Width, 0), rDst.Y + oUFS.epgShowPadding, rDst.Width - 2 * imgIcons.ImageSize.Width, , , oShw.Key = CurrentShow)
 
         End If
@@ -998,17 +995,16 @@ Module epgDraw
                 oCPanel(PanelBackColors.Favorite).Draw(g, oUFS.rgMain_ProgramTime.NewBounds)
                 iOffset = 0
                 If oShow.Scheduled Then
-                    ' Index 7 is IconStore.scheduled, 5 is heart and 6 is pegged, so the icons
-                    ' come out in the same order as the widths reserved above.
-                    g.DrawImageUnscaled(frmMain.imgIcons.Images(7), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
+                    ' The icons come out in the same order as the widths reserved above.
+                    g.DrawImageUnscaled(frmMain.imgIcons.Images(IconStore.scheduled), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
                     iOffset = iOffset + icoWidth + 2
                 End If
                 If oShow.Favorite Then
-                    g.DrawImageUnscaled(frmMain.imgIcons.Images(5), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
+                    g.DrawImageUnscaled(frmMain.imgIcons.Images(IconStore.heart), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
                     iOffset = iOffset + icoWidth + 2
                 End If
                 If oShow.Reminder Then
-                    g.DrawImageUnscaled(frmMain.imgIcons.Images(6), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
+                    g.DrawImageUnscaled(frmMain.imgIcons.Images(IconStore.pegged), oUFS.rgMain_ProgramTime.NewBounds.X + iOffset, oUFS.rgMain_ProgramTime.NewBounds.Y + IconOffset - 5)
                     iOffset = iOffset + icoWidth + 2
 
                 End If

@@ -106,10 +106,10 @@ Partial Class frmRecord
             ' (30 - 16) / 2 = 7, so they are drawn at y 227 and 267. The / gives a Double that is
             ' rounded when stored, so an odd difference such as 15 gives 7.5, which rounds to 8.
             Dim iconY As Integer = (boxHeight - frmMain.imgIcons.ImageSize.Height) / 2
-            g.DrawImage(frmMain.imgIcons.Images(0), 470, iconY + 220)
-            g.DrawImage(frmMain.imgIcons.Images(1), 500, iconY + 220)
-            g.DrawImage(frmMain.imgIcons.Images(8), 470, iconY + 260)
-            g.DrawImage(frmMain.imgIcons.Images(9), 500, iconY + 260)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.more_left), 470, iconY + 220)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.more_right), 500, iconY + 220)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.up), 470, iconY + 260)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.down), 500, iconY + 260)
         End If
         g.Dispose()
 
@@ -185,10 +185,10 @@ Partial Class frmRecord
             oUFS.programme_title.Draw(g, CStr(ssControl.recProfile.GetByIndex(ssControl.SelectedProfile)), New Rectangle(X, 225, WW - 100, boxHeight), True, -1, False)
             oUFS.programme_title.Draw(g, CStr(ssControl.recPriority.GetByIndex(ssControl.SelectedPriority)), New Rectangle(X, 265, WW - 100, boxHeight), True, -1, False)
             Dim iconY As Integer = (boxHeight - frmMain.imgIcons.ImageSize.Height) / 2
-            g.DrawImage(frmMain.imgIcons.Images(0), 470, iconY + 220)
-            g.DrawImage(frmMain.imgIcons.Images(1), 500, iconY + 220)
-            g.DrawImage(frmMain.imgIcons.Images(8), 470, iconY + 260)
-            g.DrawImage(frmMain.imgIcons.Images(9), 500, iconY + 260)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.more_left), 470, iconY + 220)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.more_right), 500, iconY + 220)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.up), 470, iconY + 260)
+            g.DrawImage(frmMain.imgIcons.Images(epgDraw.IconStore.down), 500, iconY + 260)
         End If
 
         picBackground.Image = _img

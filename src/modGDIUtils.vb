@@ -273,12 +273,12 @@ Public Class GDIList
                 Dim sby As Integer = loc.Y + h
                 Dim sbw As Integer = 30
                 Dim sbh As Integer = MaxItems * h
-                oCPanel(1).Draw(g, New Rectangle(sbx, sby, sbw, sbh))
+                oCPanel(epgDraw.PanelBackColors.Program).Draw(g, New Rectangle(sbx, sby, sbw, sbh))
                 g.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), New Rectangle(sbx + 2, sby + 2, sbw - 6, sbw - 4))
                 ' The up arrow shows only when rows are hidden above, and the down arrow only when
                 ' rows are hidden below.
                 If (BaseItem > 0) Then
-                    g.DrawImage(EPGUtils.frmMain.imgIcons.Images(8), New Point(sbx + 4, sby - 10))
+                    g.DrawImage(EPGUtils.frmMain.imgIcons.Images(epgDraw.IconStore.up), New Point(sbx + 4, sby - 10))
                 End If
                 ' The thumb spans the visible fraction of the list. Example: 20 items, BaseItem 6,
                 ' MaxItems 8, h 36 gives sbh 288 and a track of 288 - 60 = 228. That yields bounds
@@ -297,7 +297,7 @@ Public Class GDIList
 
                 g.FillRectangle(New SolidBrush(Color.FromArgb(100, Color.Black)), New Rectangle(sbx + 2, sbitemy + sbitemh + 2, sbw - 6, sbw - 4))
                 If (BaseItem + MaxItems < Items.Length) Then
-                    g.DrawImage(EPGUtils.frmMain.imgIcons.Images(9), New Point(sbx + 4, sbitemy + sbitemh - 10))
+                    g.DrawImage(EPGUtils.frmMain.imgIcons.Images(epgDraw.IconStore.down), New Point(sbx + 4, sbitemy + sbitemh - 10))
                 End If
             End If
         End If
