@@ -26,7 +26,7 @@ Public Class Form1
     ''' </summary>
     Public Event WndProc2(ByVal m As System.Windows.Forms.Message, ByRef handled As Boolean) Implements mMain.SingleInstance.ISingleInstanceForm.WndProc
     ''' <summary>
-    ''' Stays True until cleared elsewhere; while it is set, RePaintMain and dw draw nothing.
+    ''' Stays True until cleared elsewhere; while it is set, RePaintMain and PaintView draw nothing.
     ''' </summary>
     Public bLoading As Boolean = True
     ''' <summary>
@@ -764,7 +764,7 @@ Public Class Form1
                         ' lookup in the inner Try is ignored, and no change is requested.
                         Dim iChnID As Integer = CType(oChannels.Item(CurrentChannel), TVChannel).MapChannel
                         Try
-                            Dim w As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChanel(iChnID)
+                            Dim w As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChannel(iChnID)
                             If Not (w Is Nothing) Then
                                 ssControl.oSSVS.RequestChannelChange(w.Name, w.Number)
                             End If
@@ -946,7 +946,7 @@ Public Class Form1
     ''' Paints the grid surface for the current mode. Overlay mode is painted by
     ''' picChanOverlay_Paint instead, and any exception leaves whatever was already drawn.
     ''' </summary>
-    Public Sub dw(ByVal g As System.Drawing.Graphics)
+    Public Sub PaintView(ByVal g As System.Drawing.Graphics)
         Try
             If bLoading Then
                 Exit Sub
@@ -980,7 +980,7 @@ Public Class Form1
     End Sub
     Private Sub pictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pictureBox1.Paint
         CheckSizes()
-        dw(e.Graphics)
+        PaintView(e.Graphics)
     End Sub
 #End Region
 

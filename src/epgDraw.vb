@@ -698,7 +698,7 @@ Module epgDraw
         End If
         Return sTemp
     End Function
-    Public Function GetSSChanel(ByVal iMappedChannel As Integer) As HMNVSVBLib.IVideoChannel
+    Public Function GetSSChannel(ByVal iMappedChannel As Integer) As HMNVSVBLib.IVideoChannel
         Dim j As Integer
         ' Every failure path shows a modal message box and returns Nothing, so callers only need
         ' to test for Nothing. A match is the first channel whose Number equals the mapped

@@ -91,7 +91,7 @@ Public Class frmBrowseCategory
         Return aList
     End Function
 
-    Private Sub frmRecord_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub frmBrowseCategory_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Keys.Up
                 oCatList.MoveUp()
@@ -133,7 +133,7 @@ Public Class frmBrowseCategory
         End Select
     End Sub
 
-    Private Sub frmRecord_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmBrowseCategory_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CreateBackImage(Me.Width, Me.Height)
     End Sub
 

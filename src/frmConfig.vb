@@ -18,14 +18,14 @@ Public Class frmConfig
         PropertyGrid1.SelectedObject = New UserSettingsColor(oUFS)
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btApply.Click
+    Private Sub btApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btApply.Click
         ' Skin panels are rebuilt before the main window is invalidated, so its next repaint uses
         ' the new settings.
         CreateSkinPanels()
         frmMain.Invalidate()
     End Sub
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btSave.Click
+    Private Sub btSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btSave.Click
 
     End Sub
 End Class

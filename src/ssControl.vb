@@ -155,7 +155,7 @@ Module ssControl
             Dim oProc As New Process
             Dim oPI As New ProcessStartInfo
             Dim sFile As String
-            Dim sParams As String = GETDGParamsRemove_v2(oShw, oCh)
+            Dim sParams As String = GetDGParamsRemove_v2(oShw, oCh)
 
             frmMain.TopMost = False
 
@@ -164,7 +164,7 @@ Module ssControl
             sFile = sFile
             oProc.StartInfo = oPI
             oPI.FileName = sFile
-            oPI.Arguments = GETDGParamsRemove_v2(oShw, oCh)
+            oPI.Arguments = GetDGParamsRemove_v2(oShw, oCh)
             oPI.UseShellExecute = True
             oPI.ErrorDialog = False
 
@@ -223,7 +223,7 @@ Module ssControl
 
         Return Join(oD, "::")
     End Function
-    Public Function GETDGParamsRemove_v2(ByRef oShw As TVShow, ByVal oCh As TVChannel) As String
+    Public Function GetDGParamsRemove_v2(ByRef oShw As TVShow, ByVal oCh As TVChannel) As String
         Dim sParams As String = "/DR="
         sParams &= oCh.Title.Replace("::", "")
         sParams &= "::" & oShw.StartTime.ToString("yyyy/MM/dd HHmm")
@@ -363,7 +363,7 @@ Module ssControl
                     If UseDGShow Then
                         ExecDGShowCommandLine(oSShow, oChannel)
                     Else
-                        Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChanel(oChannel.MapChannel)
+                        Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChannel(oChannel.MapChannel)
                         If Not (oSSDev Is Nothing) Then
                             Dim dStartTime As Date
                             Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(-BufferStart)
@@ -419,7 +419,7 @@ Module ssControl
                 If UseDGShow Then
                     ExecDGShowRemoveRecording(oSShow, oChannel)
                 Else
-                    Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChanel(oChannel.MapChannel)
+                    Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChannel(oChannel.MapChannel)
                     If Not (oSSDev Is Nothing) Then
                         Dim dStartTime As Date
                         Dim dFixedTime As Date = oSShow.FullDateTime.AddMinutes(-BufferStart)

@@ -197,7 +197,7 @@ Public Class RecordTests
         Dim oChannel As New TVChannel With {.Title = "THREE", .MapChannel = 9}
         Assert.Equal("V02::THREE::BigMovie::Part  One. Series 0, episode 0. Chase  crash  End [EPG:s010220302030009] ::00/30/20/01/02/2030::95::9::22::CP03",
                      GetDGParams_v2(oShow, oChannel, "CP03", "22"))
-        Assert.Equal("/DR=THREE::2030/02/01 2030", GETDGParamsRemove_v2(oShow, oChannel))
+        Assert.Equal("/DR=THREE::2030/02/01 2030", GetDGParamsRemove_v2(oShow, oChannel))
     End Sub
 
     <Fact>
