@@ -100,12 +100,12 @@ Module EPGUtils
     ' Get the key from a mapped channel index
     ' i.e. index 2 -> nine1322ch
 
-    Public Function GetMappedChannelKey(ByVal sCKey As Integer) As String
+    Public Function GetMappedChannelKey(ByVal iMapChannel As Integer) As String
         Dim oChan As TVChannel
         Dim i As Integer
         For i = 0 To oChannels.Count - 1
             oChan = oChannels.GetByIndex(i)
-            If oChan.MapChannel.ToString = sCKey.ToString Then Return oChan.Key
+            If oChan.MapChannel.ToString = iMapChannel.ToString Then Return oChan.Key
         Next
         Return ""
     End Function
@@ -113,12 +113,12 @@ Module EPGUtils
     ''' <summary>
     ''' Index is the position in the config file; returns Nothing if no channel has it.
     ''' </summary>
-    Public Function GetChannelByIndex(ByVal sCKey As Integer) As TVChannel
+    Public Function GetChannelByIndex(ByVal iIndex As Integer) As TVChannel
         Dim oChan As TVChannel
         Dim i As Integer
         For i = 0 To oChannels.Count - 1
             oChan = oChannels.GetByIndex(i)
-            If oChan.Index.ToString = sCKey.ToString Then Return oChan
+            If oChan.Index.ToString = iIndex.ToString Then Return oChan
         Next
         Return Nothing
     End Function
@@ -342,11 +342,11 @@ Module EPGUtils
         Dim i As Integer
         Dim j As Integer
         Dim s As TVShow
-        Dim sL As String = ""
-        Dim sl2 As String = ""
-        Dim sIL As Boolean
-        Dim stdIR As String
-        Dim stdCL As String
+        Dim sKeys As String = ""
+        Dim sLines As String = ""
+        Dim bInclude As Boolean
+        Dim strShowCategory As String
+        Dim strListCategory As String
         Dim strTitle As String
 
         ' this function perfoms a search for the supplied categories, then adds all of the results to the olSearchResults object for display
@@ -356,41 +356,41 @@ Module EPGUtils
         Dim iResults As Integer = 0
         srKeyword = Join(CategoryList, ", ")
         For i = 0 To oShows.Count - 1
-            sIL = False
+            bInclude = False
             s = oShows.GetByIndex(i)
-            stdIR = s.Category.ToUpper.Trim
-            If Not stdIR = "" Then
+            strShowCategory = s.Category.ToUpper.Trim
+            If Not strShowCategory = "" Then
                 For j = 0 To CategoryList.Length - 1
-                    stdCL = CategoryList(j).Trim.ToUpper
-                    If (Not stdCL = "") Then
+                    strListCategory = CategoryList(j).Trim.ToUpper
+                    If (Not strListCategory = "") Then
                         ' Matching is a case-insensitive substring test, so "DRAMA" also matches
                         ' "MELODRAMA". Blank category entries are ignored.
-                        If InStr(stdIR, stdCL) > 0 Then sIL = True : Exit For
+                        If InStr(strShowCategory, strListCategory) > 0 Then bInclude = True : Exit For
                     End If
                 Next
             End If
-            If sIL Then
+            If bInclude Then
                 iResults += 1
                 ' vbNullChar separates entries; XML text cannot hold it, so no key or title does.
-                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
+                sKeys = IIf(sKeys = "", "", sKeys & vbNullChar) & s.Key
                 ' Numbering starts at 1; the line reads like "3) Wed 07:30PM  - Title".
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
+                sLines = IIf(sLines = "", "", sLines & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
+        olSearchResults.InitList(Split(sKeys, vbNullChar), Split(sLines, vbNullChar))
         srCatList = Join(CategoryList, ", ")
-        srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
+        srResults = IIf(Not sLines = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
 
     Public Function SearchShows(ByVal srchString As String) As Integer
         Dim i As Integer
         Dim s As TVShow
-        Dim sL As String = ""
-        Dim sl2 As String = ""
+        Dim sKeys As String = ""
+        Dim sLines As String = ""
         Dim strTitle As String
         Dim strTrimmedSearchString As String
 
@@ -408,15 +408,15 @@ Module EPGUtils
             ' InStr with an empty search string matches every show whose title is not empty.
             If InStr(strTitle, strTrimmedSearchString) > 0 Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
+                sKeys = IIf(sKeys = "", "", sKeys & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
+                sLines = IIf(sLines = "", "", sLines & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
-        srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
+        olSearchResults.InitList(Split(sKeys, vbNullChar), Split(sLines, vbNullChar))
+        srResults = IIf(Not sLines = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
 
@@ -426,8 +426,8 @@ Module EPGUtils
     Public Function SearchShows(ByVal srchString As String, ByVal SearchTitle As Boolean, ByVal SearchDesc As Boolean, ByVal SearchActors As Boolean, ByVal searchSubTitle As Boolean, ByVal SearchExact As Boolean) As Integer
         Dim i As Integer
         Dim s As TVShow
-        Dim sL As String = ""
-        Dim sl2 As String = ""
+        Dim sKeys As String = ""
+        Dim sLines As String = ""
         Dim strTitle As String
         Dim strTrimmedSearchString As String
         Dim bInclude As Boolean
@@ -466,15 +466,15 @@ Module EPGUtils
             ' add to results
             If bInclude Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
+                sKeys = IIf(sKeys = "", "", sKeys & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
+                sLines = IIf(sLines = "", "", sLines & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
-        srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
+        olSearchResults.InitList(Split(sKeys, vbNullChar), Split(sLines, vbNullChar))
+        srResults = IIf(Not sLines = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
 
@@ -485,8 +485,8 @@ Module EPGUtils
     Public Function SearchShows(ByVal SearchMode As SearchResultsMode) As Integer
         Dim i As Integer
         Dim s As TVShow
-        Dim sL As String = ""
-        Dim sl2 As String = ""
+        Dim sKeys As String = ""
+        Dim sLines As String = ""
         Dim strTitle As String
         Dim bInclude As Boolean
 
@@ -512,15 +512,15 @@ Module EPGUtils
             ' add to results
             If bInclude Then
                 iResults += 1
-                sL = IIf(sL = "", "", sL & vbNullChar) & s.Key
+                sKeys = IIf(sKeys = "", "", sKeys & vbNullChar) & s.Key
                 strTitle = iResults.ToString & ") " & s.StartTime.ToString("ddd hh:mmtt ") & " - " & s.Title
-                sl2 = IIf(sl2 = "", "", sl2 & vbNullChar) & strTitle
+                sLines = IIf(sLines = "", "", sLines & vbNullChar) & strTitle
             End If
         Next
 
         ' load search results
-        olSearchResults.InitList(Split(sL, vbNullChar), Split(sl2, vbNullChar))
-        srResults = IIf(Not sl2 = "", olSearchResults.Items.Length, 0)
+        olSearchResults.InitList(Split(sKeys, vbNullChar), Split(sLines, vbNullChar))
+        srResults = IIf(Not sLines = "", olSearchResults.Items.Length, 0)
         Return iResults
     End Function
 #End Region
@@ -532,14 +532,14 @@ Module EPGUtils
     Public Function GetShowOn(ByVal NewChannelKey As String, ByVal dBaseTime As Date, ByVal sMode As epgDraw.SearchCompare)
         Dim s As TVShow
         Dim i As Integer
-        Dim ohS As String
-        Dim oSD As Date
+        Dim sShowKey As String
+        Dim dBound As Date
         If oShows.Count < 0 Then Exit Function
-        oSD = dBaseTime
+        dBound = dBaseTime
         If sMode = epgDraw.SearchCompare.dNext Then
-            oSD = oSD.AddDays(7)
+            dBound = dBound.AddDays(7)
         ElseIf sMode = epgDraw.SearchCompare.dPrevious Then
-            oSD = oSD.AddDays(-7)
+            dBound = dBound.AddDays(-7)
         End If
         For i = 0 To oShows.Count - 1
             s = oShows.GetByIndex(i)
@@ -548,27 +548,27 @@ Module EPGUtils
                     ' In range means started at or before the time and not yet ended. The first
                     ' such show in key order is returned.
                     If (s.EndTime > dBaseTime And s.StartTime <= dBaseTime) Then
-                        ohS = s.Key
+                        sShowKey = s.Key
                         Exit For
                     End If
                 ElseIf sMode = epgDraw.SearchCompare.dNext Then
                     ' Returns the earliest show that has not ended by the base time and starts
                     ' within the following seven days, so a show in progress can be returned.
-                    If (s.EndTime >= dBaseTime) And (s.FullDateTime < oSD) Then
-                        ohS = s.Key
-                        oSD = s.FullDateTime
+                    If (s.EndTime >= dBaseTime) And (s.FullDateTime < dBound) Then
+                        sShowKey = s.Key
+                        dBound = s.FullDateTime
                     End If
                 ElseIf sMode = epgDraw.SearchCompare.dPrevious Then
                     ' Returns the latest show starting strictly before the base time and within
                     ' the previous seven days.
-                    If (s.FullDateTime > oSD) And (s.FullDateTime < dBaseTime) Then
-                        ohS = s.Key
-                        oSD = s.FullDateTime
+                    If (s.FullDateTime > dBound) And (s.FullDateTime < dBaseTime) Then
+                        sShowKey = s.Key
+                        dBound = s.FullDateTime
                     End If
                 End If
             End If
         Next
-        Return ohS
+        Return sShowKey
     End Function
 
     ''' <summary>

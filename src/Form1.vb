@@ -764,11 +764,11 @@ Public Class Form1
                         ' lookup in the inner Try is ignored, and no change is requested.
                         Dim iChnID As Integer = CType(oChannels.Item(CurrentChannel), TVChannel).MapChannel
                         Try
-                            Dim w As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChannel(iChnID)
-                            If Not (w Is Nothing) Then
-                                ssControl.oSSVS.RequestChannelChange(w.Name, w.Number)
+                            Dim oSSDev As HMNVSVBLib.IVideoChannel = epgDraw.GetSSChannel(iChnID)
+                            If Not (oSSDev Is Nothing) Then
+                                ssControl.oSSVS.RequestChannelChange(oSSDev.Name, oSSDev.Number)
                             End If
-                            w = Nothing
+                            oSSDev = Nothing
                         Catch
                         End Try
                         If CurrentDisplayMode <> DisplayMode.Overlay Then

@@ -48,7 +48,7 @@ Public Class TVShow
         Dim iPos As Integer
         Dim sToken As String
         Dim aTimeFormats() As String
-        Dim lcl_ParseXMLTVTime As String = strIn
+        Dim strTime As String = strIn
         ParseXMLTVTime = dDefault
         iPos = -1
         ' Tokens @DAY-1@ to @DAY5@ become that day relative to now as yyyyMMdd, so @DAY0@ is today
@@ -56,7 +56,7 @@ Public Class TVShow
         Do Until iPos > 5
             sToken = "@DAY" & iPos.ToString & "@"
             If InStr(strIn, sToken) > 0 Then
-                lcl_ParseXMLTVTime = Replace(lcl_ParseXMLTVTime, sToken, Now.AddDays(iPos).ToString("yyyyMMdd"))
+                strTime = Replace(strTime, sToken, Now.AddDays(iPos).ToString("yyyyMMdd"))
             End If
             iPos += 1
         Loop
@@ -66,7 +66,7 @@ Public Class TVShow
             ' Each key found in the text is replaced by its value, in index order, so a later key
             ' can match text produced by an earlier replacement.
             For iPos = 0 To EPGUtils.oTZ.Count - 1
-                lcl_ParseXMLTVTime = Replace(lcl_ParseXMLTVTime, CStr(EPGUtils.oTZ.GetKey(iPos)), CStr(EPGUtils.oTZ.GetByIndex(iPos)))
+                strTime = Replace(strTime, CStr(EPGUtils.oTZ.GetKey(iPos)), CStr(EPGUtils.oTZ.GetByIndex(iPos)))
             Next
         End If
 
@@ -76,10 +76,10 @@ Public Class TVShow
             ' The invariant culture makes parsing independent of the user's locale.
             ' AllowInnerWhite permits the space before the offset. Seconds are optional. The
             ' offset may be left out only when seconds are present.
-            ParseXMLTVTime = Date.ParseExact(lcl_ParseXMLTVTime, aTimeFormats, New System.Globalization.CultureInfo(System.Globalization.CultureInfo.InvariantCulture.Name), Globalization.DateTimeStyles.AllowInnerWhite)
+            ParseXMLTVTime = Date.ParseExact(strTime, aTimeFormats, New System.Globalization.CultureInfo(System.Globalization.CultureInfo.InvariantCulture.Name), Globalization.DateTimeStyles.AllowInnerWhite)
         Catch
             ' Entries are separated by Chr(233), the same scheme as ChannelsNotFound.
-            EPGUtils.DatesNotFound = EPGUtils.DatesNotFound & IIf(EPGUtils.DatesNotFound <> "", Chr(233), "") & lcl_ParseXMLTVTime
+            EPGUtils.DatesNotFound = EPGUtils.DatesNotFound & IIf(EPGUtils.DatesNotFound <> "", Chr(233), "") & strTime
         End Try
     End Function
 
@@ -180,16 +180,16 @@ Public Class TVShow
             Category = utils.GetInnerText(oNd, "category")
             If Category <> "" Then
                 Dim strArray() As String = Category.Split("/"c)
-                Dim istrPart As Integer
+                Dim iPart As Integer
                 If strArray.Length > 0 Then
-                    For istrPart = 0 To strArray.Length - 1
+                    For iPart = 0 To strArray.Length - 1
                         ' The key is trimmed, then upper case with spaces as underscores, so "Motor
                         ' Racing" and " motor racing" share MOTOR_RACING. The first spelling seen
                         ' is kept as the value.
-                        Dim lcl_category As String = strArray(istrPart).Trim.Replace(" ", "_").ToUpper
+                        Dim strKey As String = strArray(iPart).Trim.Replace(" ", "_").ToUpper
                         ' Blank parts, such as the one after a trailing "/", are skipped.
-                        If strArray(istrPart).Trim <> "" AndAlso Not EPGUtils.oCategories.ContainsKey(lcl_category) Then
-                            EPGUtils.oCategories.Add(lcl_category, strArray(istrPart))
+                        If strArray(iPart).Trim <> "" AndAlso Not EPGUtils.oCategories.ContainsKey(strKey) Then
+                            EPGUtils.oCategories.Add(strKey, strArray(iPart))
                         End If
                     Next
                 End If

@@ -420,45 +420,45 @@ Public Class UserFontSettings
         ' Ids that match no branch are skipped.
         Dim oChNodes As XmlNodeList = oChDoc.SelectNodes("//font")
         Dim sName As String = ""
-        Dim si As String
-        Dim v As String
-        Dim sid As String
-        Dim b As String
+        Dim sPresetId As String
+        Dim sFontId As String
+        Dim sColorId As String
+        Dim sRegionId As String
         If oChNodes.Count > 0 Then
             For idx = 0 To oChNodes.Count - 1
                 nNode = oChNodes.Item(idx)
-                v = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
+                sFontId = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
 
-                If v = "default" Then
+                If sFontId = "default" Then
                     ' The default font is loaded without a base font; every other font below is
                     ' loaded with DefaultUserFont as its base.
                     DefaultUserFont.LoadFromXMLSetting(nNode)
-                ElseIf v = "overlay_tvchannel" Then
+                ElseIf sFontId = "overlay_tvchannel" Then
                     ' Font elements are handled in document order. Any font listed before the
                     ' "default" element gets DefaultUserFont as its base before that element has
                     ' been read into it, so the "default" element must come first in the file.
                     overlay_tvchannel.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "programme_title" Then
+                ElseIf sFontId = "programme_title" Then
                     programme_title.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "channel" Then
+                ElseIf sFontId = "channel" Then
                     channel.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "title" Then
+                ElseIf sFontId = "title" Then
                     title.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "line1" Then
+                ElseIf sFontId = "line1" Then
                     line1.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "line2" Then
+                ElseIf sFontId = "line2" Then
                     line2.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "time" Then
+                ElseIf sFontId = "time" Then
                     time.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "bigtime" Then
+                ElseIf sFontId = "bigtime" Then
                     bigtime.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "results_programme_title" Then
+                ElseIf sFontId = "results_programme_title" Then
                     results_programme_title.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "results_header" Then
+                ElseIf sFontId = "results_header" Then
                     results_header.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "channel_header" Then
+                ElseIf sFontId = "channel_header" Then
                     channel_header.LoadFromXMLSetting(nNode, DefaultUserFont)
-                ElseIf v = "timeline" Then
+                ElseIf sFontId = "timeline" Then
                     timeline.LoadFromXMLSetting(nNode, DefaultUserFont)
                 End If
             Next
@@ -490,29 +490,29 @@ Public Class UserFontSettings
         If oChNodes.Count > 0 Then
             For idx = 0 To oChNodes.Count - 1
                 nNode = oChNodes.Item(idx)
-                si = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
+                sPresetId = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
 
-                If si = "timeslot_width" Then
+                If sPresetId = "timeslot_width" Then
                     ' CInt throws OverflowException when the Long from GetAttrLong is outside the
                     ' Integer range. The fallbacks passed here differ from the field initialisers.
                     ' For example, channelheight uses 66 here, while epgChannelHeight starts at 32
                     ' when no such preset element exists.
                     Me.epgTimeslotWidth = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 200))
-                ElseIf si = "timeslot_minutes" Then
+                ElseIf sPresetId = "timeslot_minutes" Then
                     Me.epgTimeslotMinutes = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 30))
-                ElseIf si = "channelheight" Then
+                ElseIf sPresetId = "channelheight" Then
                     Me.epgChannelHeight = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 66))
-                ElseIf si = "channelpadding" Then
+                ElseIf sPresetId = "channelpadding" Then
                     Me.epgChannelPadding = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 2))
-                ElseIf si = "showpadding" Then
+                ElseIf sPresetId = "showpadding" Then
                     Me.epgShowPadding = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 4))
-                ElseIf si = "results_item_height" Then
+                ElseIf sPresetId = "results_item_height" Then
                     Me.epgResultsHeight = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 36))
-                ElseIf si = "small_overlay_height" Then
+                ElseIf sPresetId = "small_overlay_height" Then
                     Me.epgOverlaySmall = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 30))
-                ElseIf si = "medium_overlay_height" Then
+                ElseIf sPresetId = "medium_overlay_height" Then
                     Me.epgOverlayMedium = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 130))
-                ElseIf si = "large_overlay_height" Then
+                ElseIf sPresetId = "large_overlay_height" Then
                     Me.epgOverlayLarge = CInt(EPGUtils.oXML.GetAttrLong(nNode, "value", 300))
                 End If
             Next
@@ -525,48 +525,48 @@ Public Class UserFontSettings
         If oChNodes.Count > 0 Then
             For idx = 0 To oChNodes.Count - 1
                 nNode = oChNodes.Item(idx)
-                b = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
+                sRegionId = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
 
 
-                If b = "browse_channels" Then
+                If sRegionId = "browse_channels" Then
                     ' Every region is built with the same 800, 538 pair, so a change to one should
                     ' be made to all of them. If a region id appears twice, the later element
                     ' replaces the earlier rectangle.
                     Me.rgBrowse_channels = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "browse_results" Then
+                ElseIf sRegionId = "browse_results" Then
                     Me.rgBrowse_results = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "browse_programback" Then
+                ElseIf sRegionId = "browse_programback" Then
                     Me.rgBrowse_programback = New ScalableRectangle(nNode, 800, 538)
 
-                ElseIf b = "now_channels" Then
+                ElseIf sRegionId = "now_channels" Then
                     Me.rgNow_channels = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "now_results" Then
+                ElseIf sRegionId = "now_results" Then
                     Me.rgNow_results = New ScalableRectangle(nNode, 800, 538)
 
-                ElseIf b = "cb_channels" Then
+                ElseIf sRegionId = "cb_channels" Then
                     Me.rgCB_channels = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "cb_results" Then
+                ElseIf sRegionId = "cb_results" Then
                     Me.rgCB_results = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "cb_programback" Then
+                ElseIf sRegionId = "cb_programback" Then
                     Me.rgCB_programback = New ScalableRectangle(nNode, 800, 538)
 
-                ElseIf b = "middle_band" Then
+                ElseIf sRegionId = "middle_band" Then
                     Me.rgMiddle_Band = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "main_bigtime" Then
+                ElseIf sRegionId = "main_bigtime" Then
                     Me.rgMain_BigTime = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "search_results" Then
+                ElseIf sRegionId = "search_results" Then
                     Me.rgSearch_Results = New ScalableRectangle(nNode, 800, 538)
 
-                ElseIf b = "overlay_programback" Then
+                ElseIf sRegionId = "overlay_programback" Then
                     Me.rgOverlay_programback = New ScalableRectangle(nNode, 800, 538)
-                ElseIf b = "overlay_channel" Then
+                ElseIf sRegionId = "overlay_channel" Then
                     Me.rgOverlay_TVChannel = New ScalableRectangle(nNode, 800, 538)
 
 
-                ElseIf b = "main_title" Then
+                ElseIf sRegionId = "main_title" Then
                     Me.rgMain_Title = New ScalableRectangle(nNode, 800, 538)
 
-                ElseIf b = "main_programtime" Then
+                ElseIf sRegionId = "main_programtime" Then
                     Me.rgMain_ProgramTime = New ScalableRectangle(nNode, 800, 538)
 
 
@@ -581,39 +581,39 @@ Public Class UserFontSettings
         If oChNodes.Count > 0 Then
             For idx = 0 To oChNodes.Count - 1
                 nNode = oChNodes.Item(idx)
-                sid = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
+                sColorId = EPGUtils.oXML.GetAttr(nNode, "id", "unknown")
                 ' The value and selected attributes are read separately. A missing selected
                 ' attribute falls back to the string "#FFFFFF" even when value is present, so both
                 ' attributes should be given.
-                If sid = "channel_back" Then
+                If sColorId = "channel_back" Then
                     ' Color.FromArgb(255, c) keeps the RGB of c but always sets alpha to 255. Any
                     ' alpha bits in the value from HexToInt are thrown away, so skin colours
                     ' always load fully opaque. For example, &H00336699 gives alpha 0 from the
                     ' inner call and alpha 255 with the same RGB from the outer one.
                     Me.channel_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.channel_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "programme_back" Then
+                ElseIf sColorId = "programme_back" Then
                     Me.programme_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.programme_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "favorite_back" Then
+                ElseIf sColorId = "favorite_back" Then
                     Me.favorite_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.favorite_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "reminder_back" Then
+                ElseIf sColorId = "reminder_back" Then
                     Me.reminder_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.reminder_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "scheduled_back" Then
+                ElseIf sColorId = "scheduled_back" Then
                     Me.scheduled_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.scheduled_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "main_back" Then
+                ElseIf sColorId = "main_back" Then
                     Me.main_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.main_Back_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "dlg_error" Then
+                ElseIf sColorId = "dlg_error" Then
                     Me.dlg_Error_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.dlg_Error_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "dlg_question" Then
+                ElseIf sColorId = "dlg_question" Then
                     Me.dlg_Question_Back = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.dlg_Question_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
-                ElseIf sid = "dlg_result" Then
+                ElseIf sColorId = "dlg_result" Then
                     Me.dlg_Result = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "value", "#FFFFFF"))))
                     Me.dlg_Result_Selected = Color.FromArgb(255, Color.FromArgb(GDIUtils.HexToInt(EPGUtils.oXML.GetAttr(nNode, "selected", "#FFFFFF"))))
                 End If

@@ -72,8 +72,8 @@ Public Class frmBrowseCategory
         _img = New Bitmap(w, h)
         gBitmap = Graphics.FromImage(_img)
         PaintDlgBackground(gBitmap, w, h, "BROWSE BY CATEGORY", "HIT <ENTER> TO SEARCH - <ESC> TO EXIT", "", Color.DarkRed)
-        Dim offL As Integer = 30, offh As Integer = 120
-        oUFS.programme_title.DrawOutline(gBitmap, "Categories:", New Rectangle(offL, 90, offh, 40), False, -1, False)
+        Dim offL As Integer = 30, offW As Integer = 120
+        oUFS.programme_title.DrawOutline(gBitmap, "Categories:", New Rectangle(offL, 90, offW, 40), False, -1, False)
         gBitmap.Dispose()
         picBackground.Image = _img
     End Sub

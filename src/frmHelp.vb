@@ -55,20 +55,20 @@ Public Class frmHelp
     ''' 50, and the action column at x = 150 with a width of Width - 160 (592 on the 752-wide form).
     ''' </summary>
     Public Sub drawHelpPage(ByRef g As Graphics, ByVal Pages(,) As String)
-        Dim lngEBol As Integer = 50
-        Dim lngEPageTab As Integer = 150
-        Dim lngEWidth As Integer = 95
-        Dim lngEPageNameTab As Integer = Me.Width - (lngEPageTab) - 10
-        Dim lngEPageNameWidth As Integer = 100
+        Dim iKeyLeft As Integer = 50
+        Dim iActionLeft As Integer = 150
+        Dim iKeyWidth As Integer = 95
+        Dim iActionWidth As Integer = Me.Width - (iActionLeft) - 10
+        Dim iTop As Integer = 100
 
-        Dim i, lngSpacing As Integer
-        lngSpacing = 35
+        Dim i, iRowHeight As Integer
+        iRowHeight = 35
 
         Try
             For i = 0 To Pages.GetUpperBound(0)
-                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 0), New Rectangle(lngEBol, i * lngSpacing + lngEPageNameWidth, lngEWidth, lngSpacing), False, -1, True)
-                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 1), New Rectangle(lngEPageTab, i * lngSpacing + lngEPageNameWidth, lngEPageNameTab, lngSpacing), False, -1, False)
-                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 2), New Rectangle(lngEPageTab, i * lngSpacing + lngEPageNameWidth, lngEPageNameTab, lngSpacing), False, -1, True)
+                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 0), New Rectangle(iKeyLeft, i * iRowHeight + iTop, iKeyWidth, iRowHeight), False, -1, True)
+                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 1), New Rectangle(iActionLeft, i * iRowHeight + iTop, iActionWidth, iRowHeight), False, -1, False)
+                EPGUtils.oUFS.bigtime.DrawOutline(g, Pages(i, 2), New Rectangle(iActionLeft, i * iRowHeight + iTop, iActionWidth, iRowHeight), False, -1, True)
             Next
         Catch ex As Exception
         End Try
