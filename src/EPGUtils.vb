@@ -284,8 +284,6 @@ Module EPGUtils
             myXML.LoadXml(strGuideData)
 
             ' cycle through the xml document and store the infos
-            Dim chgd As String = ""
-            Dim chanNm As String = ""
             SetLoadingText("PROCESSING SHOWS FOR " & Today.AddDays(iDay).ToString("d/MMM"))
             xNodes = myXML.SelectNodes("//programme")      ' select all of the programme nodes
             If xNodes.Count > 0 Then

@@ -186,7 +186,6 @@ Public Class Form1
     ''' move between channels near the visible time.
     ''' </summary>
     Public Sub Browse_Hndlr(ByVal e As System.Windows.Forms.KeyEventArgs)
-        Dim ctl As Boolean = True
         Select Case e.KeyCode
             Case Keys.Left
                 '"Move Time Up"
@@ -197,9 +196,9 @@ Public Class Form1
                         ' Ctrl jumps back a day (1440 minutes) and Shift jumps back six hours (360
                         ' minutes) from the current show's start before the previous show is
                         ' looked up.
-                        If e.Control = ctl Then
+                        If e.Control Then
                             iAdjust = -1440
-                        ElseIf e.Shift = ctl Then
+                        ElseIf e.Shift Then
                             iAdjust = -360
                         End If
                         oComparisonShow = oShows(CurrentShow)
@@ -237,9 +236,9 @@ Public Class Form1
                         Dim iAdjust As Integer = 0
                         Dim oComparisonShow As TVShow
                         oComparisonShow = oShows(CurrentShow)
-                        If e.Control = ctl Then
+                        If e.Control Then
                             iAdjust = 1440
-                        ElseIf e.Shift = ctl Then
+                        ElseIf e.Shift Then
                             iAdjust = 360
                         End If
                         ' Searches from one minute after the current show ends, plus the Ctrl (one
@@ -265,9 +264,7 @@ Public Class Form1
                 'Channel Up
                 Dim sPreviousChannel As String = epgDraw.GetPreviousChannel(CurrentChannel)
                 ' An empty string means there is no channel above, so nothing changes.
-                Dim b As Boolean = Not (sPreviousChannel = "")
-
-                If b Then
+                If sPreviousChannel <> "" Then
                     ' The probe time is half a timeslot into the visible window on BaseDay. The
                     ' show on or before that time becomes the selection on the new channel.
                     Dim sNewShow As String = GetShowOn(sPreviousChannel, BaseDate.AddDays(BaseDay).AddMinutes(BaseMinute + (oUFS.epgTimeslotMinutes / 2)), SearchCompare.dPrevious)
@@ -285,9 +282,7 @@ Public Class Form1
             Case Keys.Down
                 'Channel Down
                 Dim sNextChannel As String = epgDraw.GetNextChannel(CurrentChannel)
-                Dim b As Boolean = Not (sNextChannel = "")
-
-                If b Then
+                If sNextChannel <> "" Then
                     ' The probe is 15 minutes past the window start rather than half a timeslot.
                     Dim sNewShow As String = GetShowOn(sNextChannel, BaseDate.AddDays(BaseDay).AddMinutes(BaseMinute + 15), SearchCompare.dPrevious)
 
@@ -346,7 +341,6 @@ Public Class Form1
     ''' key is non-empty and present in oShows.
     ''' </summary>
     Public Sub SearchResults_Hndlr(ByVal e As System.Windows.Forms.KeyEventArgs)
-        Dim ctl As Boolean = True
         Dim sNewKey As String = ""
         Select Case e.KeyCode
             Case Keys.PageDown
@@ -365,7 +359,7 @@ Public Class Form1
                 'move channel down 
             Case Keys.Up
                 'move page up / up one item
-                If e.Control = ctl Then
+                If e.Control Then
                     'page up
                     olSearchResults.MovePageUp()
                 Else
@@ -377,7 +371,7 @@ Public Class Form1
                 'move channel up
             Case Keys.Down
                 'move page down / down one item
-                If e.Control = ctl Then
+                If e.Control Then
                     'page down
                     olSearchResults.MovePageDown()
                 Else
@@ -417,18 +411,14 @@ Public Class Form1
             Case Keys.Up
                 ' At the first or last channel the neighbour is "", and the view stays as it is.
                 Dim sPreviousChannel As String = epgDraw.GetPreviousChannel(CurrentChannel)
-                Dim b As Boolean = Not (sPreviousChannel = "")
-
-                If b Then
+                If sPreviousChannel <> "" Then
                     CurrentShow = ""
                     CurrentChannel = sPreviousChannel
                     epgDraw.EnsureChannelVisible(-1)
                 End If
             Case Keys.Down
                 Dim sNextChannel As String = epgDraw.GetNextChannel(CurrentChannel)
-                Dim b As Boolean = Not (sNextChannel = "")
-
-                If b Then
+                If sNextChannel <> "" Then
                     CurrentShow = ""
                     CurrentChannel = sNextChannel
                     epgDraw.EnsureChannelVisible(-1)
@@ -480,9 +470,7 @@ Public Class Form1
             Case Keys.Right
             Case Keys.Up
                 Dim sPreviousChannel As String = epgDraw.GetPreviousChannel(CurrentChannel)
-                Dim b As Boolean = Not (sPreviousChannel = "")
-
-                If b Then
+                If sPreviousChannel <> "" Then
                     CurrentShow = ""
                     CurrentChannel = sPreviousChannel
                     epgDraw.EnsureChannelVisible(-1)
@@ -490,9 +478,7 @@ Public Class Form1
 
             Case Keys.Down
                 Dim sNextChannel As String = epgDraw.GetNextChannel(CurrentChannel)
-                Dim b As Boolean = Not (sNextChannel = "")
-
-                If b Then
+                If sNextChannel <> "" Then
                     CurrentShow = ""
                     CurrentChannel = sNextChannel
                     epgDraw.EnsureChannelVisible(-1)

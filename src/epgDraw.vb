@@ -704,8 +704,6 @@ Module epgDraw
         ' to test for Nothing. A match is the first channel whose Number equals the mapped
         ' channel.
         If ssAvail AndAlso iMappedChannel > -1 Then
-            Dim i As Integer = iMappedChannel
-
             If oSSVS.ChannelCount < 1 Then
                 MsgBox("No channels Found!")
                 Return Nothing
@@ -713,7 +711,7 @@ Module epgDraw
 
             For j = 0 To oSSVS.ChannelCount - 1
 
-                If oSSVS.GetChannel(j).Number = i Then
+                If oSSVS.GetChannel(j).Number = iMappedChannel Then
                     Return oSSVS.GetChannel(j)
                 End If
             Next j
@@ -773,7 +771,6 @@ Module epgDraw
                     ' flags record the clipping for the arrows. With a 10:00 window and a minute
                     ' width of 6, a 9:30 to 10:45 show gets x 0, y 45, and a width of 270 pixels.
                     x = DateDiff(DateInterval.Minute, BaseDateTime, oShow.StartTime)
-                    x = DateDiff(DateInterval.Minute, BaseDateTime, oShow.StartTime)
                     If x < 0 Then
                         x = 0
                         bStartBefore = True
@@ -805,8 +802,6 @@ Module epgDraw
     End Sub
 
     Public Sub DrawShowAt(ByRef g As System.Drawing.Graphics, ByRef oShw As TVShow, ByRef rDst As Rectangle, ByRef picMain As Control, ByRef imgIcons As ImageList, Optional ByVal bStartBefore As Boolean = False, Optional ByVal bEndAfter As Boolean = False, Optional ByVal tMask As String = "")
-        Dim bTrue As Boolean
-        bTrue = True
         Dim pSelected As PanelBackColors
         Dim x As Integer
         pSelected = PanelBackColors.Program
@@ -821,20 +816,20 @@ Module epgDraw
         oShw.Reminder = InStr(sReminders, ";" & oShw.Key & ";") > 0
 
         If oShw.Key = CurrentShow Then
-            If (oShw.Scheduled = bTrue) Then
+            If oShw.Scheduled Then
                 pSelected = PanelBackColors.ScheduledSelected
-            ElseIf oShw.Reminder = bTrue Then
+            ElseIf oShw.Reminder Then
                 pSelected = PanelBackColors.ReminderSelected
-            ElseIf oShw.Favorite = bTrue Then
+            ElseIf oShw.Favorite Then
                 pSelected = PanelBackColors.FavoriteSelected
             Else
                 pSelected = PanelBackColors.ProgramSelected
             End If
-        ElseIf (oShw.Scheduled = bTrue) Then
+        ElseIf oShw.Scheduled Then
             pSelected = PanelBackColors.Scheduled
-        ElseIf oShw.Reminder = bTrue Then
+        ElseIf oShw.Reminder Then
             pSelected = PanelBackColors.Reminder
-        ElseIf oShw.Favorite = bTrue Then
+        ElseIf oShw.Favorite Then
             pSelected = PanelBackColors.Favorite
         Else
             pSelected = PanelBackColors.Program

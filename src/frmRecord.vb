@@ -197,8 +197,7 @@ Partial Class frmRecord
 
 
     Private Sub frmRecord_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        Dim key As Keys = e.KeyCode
-        Select Case key
+        Select Case e.KeyCode
             Case Keys.Up
                 ' A value of -1 means there is no priority to choose, so Up and Down do nothing
                 ' and the rows are not drawn.

@@ -112,13 +112,11 @@ Module ssControl
             Dim sCompression As String
             Dim sPrior As String
             Dim sFile As String
-            Dim sParams As String = GetDGParams_v2(oShw, oCh, "CP01", "22")
 
             frmMain.TopMost = False
 
             sFile = DGShowFullPath
             If InStr(sFile, " ") > 0 Then sFile = Chr(34) & sFile & Chr(34)
-            sFile = sFile
             oProc.StartInfo = oPI
             oPI.FileName = sFile
             sPrior = CStr(recPriority.GetKey(SelectedPriority))
@@ -155,13 +153,11 @@ Module ssControl
             Dim oProc As New Process
             Dim oPI As New ProcessStartInfo
             Dim sFile As String
-            Dim sParams As String = GetDGParamsRemove_v2(oShw, oCh)
 
             frmMain.TopMost = False
 
             sFile = DGShowFullPath
             If InStr(sFile, " ") > 0 Then sFile = Chr(34) & sFile & Chr(34)
-            sFile = sFile
             oProc.StartInfo = oPI
             oPI.FileName = sFile
             oPI.Arguments = GetDGParamsRemove_v2(oShw, oCh)
