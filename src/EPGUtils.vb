@@ -105,7 +105,7 @@ Module EPGUtils
         Dim i As Integer
         For i = 0 To oChannels.Count - 1
             oChan = oChannels.GetByIndex(i)
-            If oChan.MapChannel.ToString = iMapChannel.ToString Then Return oChan.Key
+            If oChan.MapChannel = iMapChannel Then Return oChan.Key
         Next
         Return ""
     End Function
@@ -118,7 +118,7 @@ Module EPGUtils
         Dim i As Integer
         For i = 0 To oChannels.Count - 1
             oChan = oChannels.GetByIndex(i)
-            If oChan.Index.ToString = iIndex.ToString Then Return oChan
+            If oChan.Index = iIndex Then Return oChan
         Next
         Return Nothing
     End Function
@@ -192,7 +192,7 @@ Module EPGUtils
                     oChan.LongTitle = oXML.GetAttr(oChNode, "longtitle", "")
 
                     ' Add it to the channel list
-                    oChannels.Add(oChan.Key.ToString, oChan)
+                    oChannels.Add(oChan.Key, oChan)
                     oChan.PreviousChannel = strPrevious
                     ' A channel with an empty epgkey breaks the chain, because the next channel
                     ' gets no link back to it.
@@ -732,7 +732,7 @@ Module EPGUtils
                 Try
                     ' If the current channel cannot be read, the recorder is marked unavailable
                     ' and channel 2 is used.
-                    iChan = Int32.Parse(ssControl.oSSVS.CurrentChannel.Number.ToString())
+                    iChan = ssControl.oSSVS.CurrentChannel.Number
                 Catch
                     ssControl.ssAvail = False
                 End Try

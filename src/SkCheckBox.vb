@@ -9,7 +9,7 @@ Partial Public Class SkCheckBox
     End Sub
     Protected Overrides Sub OnPaint(ByVal pevent As System.Windows.Forms.PaintEventArgs)
         If MyBase.DesignMode Then
-            pevent.Graphics.DrawString("[] - " & Me.Text.ToString, Me.Font, New SolidBrush(Me.ForeColor), 0, 0)
+            pevent.Graphics.DrawString("[] - " & Me.Text, Me.Font, New SolidBrush(Me.ForeColor), 0, 0)
         Else
             ' Image must be set at run time, because a Nothing image makes this call throw.
             pevent.Graphics.DrawImage(MyBase.Image, 0, 0)

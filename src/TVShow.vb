@@ -109,8 +109,8 @@ Public Class TVShow
     ''' </summary>
     Public Function LoadFromXMLTVNode(ByRef oNd As XmlNode) As Boolean
         Dim utils As New XMLUtils
-        Dim strStart As Object
-        Dim strStop As Object
+        Dim strStart As String
+        Dim strStop As String
         Dim StartTime As Date
         Dim StopTime As Date
         Dim strChannel As String

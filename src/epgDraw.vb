@@ -93,7 +93,7 @@ Module epgDraw
         g.DrawImageUnscaled(imgIcons.Images(IconStore.more_left), rMain.X, iYOffset)
         g.DrawImageUnscaled(imgIcons.Images(IconStore.more_right), rMain.Right - imgIcons.ImageSize.Width, iYOffset)
 
-        oUFS.overlay_tvchannel.Draw(g, " " & oChan.MapChannel.ToString & " : " & oChan.Title, Rectangle.Inflate(rMain, 0, 0), True, , bSelected)
+        oUFS.overlay_tvchannel.Draw(g, " " & oChan.MapChannel.ToString & " : " & oChan.Title, rMain, True, , bSelected)
 
         'Draw the big time
         drawBigTime(g)
@@ -402,7 +402,7 @@ Module epgDraw
         If CurrentDisplayMode = DisplayMode.ShowingNow Then
             Dim oShow As TVShow
 
-            oUFS.timeline.Draw(g, "NOW SHOWING - " & Now.ToString("h:mm tt").ToUpper.ToString, oUFS.rgProgramme_Header.NewBounds, False)
+            oUFS.timeline.Draw(g, "NOW SHOWING - " & Now.ToString("h:mm tt").ToUpper, oUFS.rgProgramme_Header.NewBounds, False)
             ' The clip keeps show panels inside the results region. It is reset before the channel
             ' column is drawn.
             g.SetClip(oUFS.rgBrowse_results.NewBounds)
@@ -587,9 +587,9 @@ Module epgDraw
         For i = 0 To oUFS.cMaxTimeslots - 2
             ' One label per timeslot, from the window start. The last timeslot counted in
             ' cMaxTimeslots gets no label.
-            oUFS.timeline.Draw(g, BaseTime.AddMinutes(i * oUFS.epgTimeslotMinutes).ToString("h:mm tt").ToUpper.ToString, oUFS.rgProgramme_Header.NewBounds.Left + i * oUFS.epgTimeslotWidth, oUFS.rgProgramme_Header.NewBounds.Top, oUFS.epgTimeslotWidth, , , False)
+            oUFS.timeline.Draw(g, BaseTime.AddMinutes(i * oUFS.epgTimeslotMinutes).ToString("h:mm tt").ToUpper, oUFS.rgProgramme_Header.NewBounds.Left + i * oUFS.epgTimeslotWidth, oUFS.rgProgramme_Header.NewBounds.Top, oUFS.epgTimeslotWidth, , , False)
         Next
-        oUFS.channel_header.Draw(g, BaseTime.ToString("     dddd").ToUpper.ToString, oUFS.rgChannel_Header.NewBounds, , , False)
+        oUFS.channel_header.Draw(g, BaseTime.ToString("     dddd").ToUpper, oUFS.rgChannel_Header.NewBounds, , , False)
 
         ' The clip cuts off shows that run past the results region.
         g.SetClip(oUFS.rgBrowse_results.NewBounds)

@@ -60,7 +60,7 @@ Public Class frmSplash
     Try
       ' Input is first read as a Base64 serialized string array; if that fails, the whole string
       ' becomes one argument.
-      strArgs = CType(mMain.SerialHelper.DeserializeFromBase64String(strCmd), String())
+      strArgs = mMain.SerialHelper.DeserializeFromBase64String(strCmd)
       HandleCommand(strArgs)
     Catch ex As Exception
       HandleCommand(New String() {strCmd})

@@ -39,7 +39,7 @@ Public Class frmSrch
       Using oBand As New System.Drawing.SolidBrush(Color.FromArgb(100, Color.Black))
         .FillRectangle(oBand, Rectangle.Inflate(New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height), 0, oUFS.epgChannelPadding))
       End Using
-      Dim rcTemp As System.Drawing.Rectangle = Rectangle.Inflate(New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height), 0, 0)
+      Dim rcTemp As System.Drawing.Rectangle = New Rectangle(0, rcChBar.Top, Width, oUFS.bigtime.CoreFont.Height)
       oUFS.bigtime.DrawOutline(g, "NOW SHOWING - BASIC SEARCH", rcTemp, True, -1, True)
       rcTemp.Y = rcTemp.Height + rcTemp.Height + 20
       oUFS.bigtime.DrawOutline(g, "ENTER SEARCH PHRASE:", rcTemp, True, -1, False)
