@@ -536,7 +536,6 @@ Public Class Form1
     ''' at the end.
     ''' </summary>
     Private Sub Form1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        Dim bHandled As Boolean = False
         Try
             ' The guide is forced back on top on every key press.
             EPGUtils.frmMain.TopMost = True

@@ -50,9 +50,6 @@ Public Class ScalableRectangle
 
     Public Function GetNewRect(ByVal NewBounds As Rectangle) As Rectangle
         Dim RetRect As Rectangle = New Rectangle(OrigBounds.Location, OrigBounds.Size)
-        Dim ScaleH, ScaleV As Double
-        ScaleH = 1
-        ScaleV = 1
 
         If AnchorTop And AnchorBottom Then
             ' Both margins are kept, so the height changes as much as the canvas does. For

@@ -35,7 +35,6 @@ Public Class UserFont
         Dim x As Integer = myRect.Left
         Dim y As Integer = myRect.Top
         Dim w As Integer = myRect.Width
-        Dim h As Integer = myRect.Height
         Dim tTitle As String = GDIUtils.GetTruncatedString(g, CoreFont, Title, "..", w, myRect.Height)
         If CenterText Then x += Int((w - g.MeasureString(tTitle, CoreFont).Width) / 2)
         Dim VertOffset As Integer = IIf(CenterVert > -1, CenterVert - Int((CoreFont.Height) / 2), 0)
@@ -59,7 +58,6 @@ Public Class UserFont
         Dim x As Integer = myRect.Left
         Dim y As Integer = myRect.Top
         Dim w As Integer = myRect.Width
-        Dim h As Integer = myRect.Height
         ' The rectangle form lets DrawString wrap and clip inside myRect. The cut text is returned
         ' so callers know what was shown.
         Dim tTitle As String = GDIUtils.GetTruncatedString(g, CoreFont, Title, "..", w, myRect.Height)

@@ -53,7 +53,6 @@ Module epgDraw
         Dim rMain As New System.Drawing.Rectangle
         Dim bSelected As Boolean
 
-        Dim overlayWidth As Integer = picChanOverlay.Width
         Dim curMinute As Integer
 
         ' With no current channel, the first key is taken. Without channels nothing is drawn.
@@ -73,7 +72,6 @@ Module epgDraw
         Dim oShow As TVShow
         oChan = oChannels.Item(CurrentChannel)
         sNowShowKey = GetShowOn(oChan.Key, BaseDate.AddMinutes(curMinute), SearchCompare.InRange)
-        Dim sOverlayShowKey As String = ""
 
         ' The channel counts as selected only while the current channel equals OriginalChannel.
         ' Only an unselected channel gets the change-channel icon.
@@ -153,7 +151,6 @@ Module epgDraw
 
     Sub FixOverlaySizes(ByVal OSize As OverlaySize)
 
-        Dim iSWidth As Integer = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width
         Dim iSHeight As Integer = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height
         Dim iTopGap As Integer
         With frmMain
@@ -498,10 +495,6 @@ Module epgDraw
 
     Sub paintSearchResults(ByRef g As System.Drawing.Graphics, ByRef picMain As Control, ByRef imgIcons As ImageList)
         If oChannels.Count = 0 Then Exit Sub
-
-
-        Dim BaseTime As Date
-        BaseTime = New Date(Now.Year, Now.Month, Now.Day, 0, 0, 0).AddMinutes(BaseMinute)
 
         oIPanel(0).Draw(g, oUFS.rgSearch_Results.NewBounds)
         oIPanel(0).Draw(g, oUFS.rgBrowse_programback.NewBounds)
