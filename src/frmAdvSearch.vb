@@ -56,11 +56,10 @@ Public Class frmAdvSearch
         ' Pixels left in TransparencyKey show through the form.
         g.Clear(TransparencyKey)
         Dim rc1 As Rectangle = New Rectangle(0, 0, oCB.Width, oCB.Height)
-        Dim rc2 As Rectangle = rc1
         Dim sb1 As SkinBoxControl.SkinBox = oSB.CreateSkinBox(oColor, 1.0)
         ' The skin is drawn 5 pixels larger on every side, so its outer edges are clipped off the
         ' bitmap.
-        sb1.Draw(g, Rectangle.Inflate(rc2, 5, 5))
+        sb1.Draw(g, Rectangle.Inflate(rc1, 5, 5))
         ' Vertically centres the icon, e.g. height 32 and icon 16 give y = 8.
         g.DrawImage(frmMain.imgIcons.Images(IIf(oCB.Checked, epgDraw.IconStore.check_on, epgDraw.IconStore.check_off)), oUFS.epgChannelPadding * 2, CInt((oCB.Height - frmMain.imgIcons.ImageSize.Height) / 2))
         g.Dispose()
